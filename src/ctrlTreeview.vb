@@ -965,7 +965,7 @@ Friend Class ctrlTreeview
 
         Dim selectedBase As String = Me.cboBase.Text
         Dim parentID As String = BaseKeyIDByName(selectedBase)
-        Dim filePath As String = AppFilesFolder(parentID, False)
+        Dim filePath As String = gApp.AppFilesFolder(parentID, False)
 
         Try
             If isImage Then

@@ -894,7 +894,7 @@ Class dlgOutlook
                             '
                             '   add the message to the selected project
                             '
-                            If AddOutlookMessages(baseName, "", key) Then
+                            If gApp.AddOutlookMessages(baseName, "", key) Then
                                 LoadData(baseName, False)
                             End If
                         End If

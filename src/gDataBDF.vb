@@ -475,7 +475,7 @@ Friend NotInheritable Class gDataBDF
          If Directory.Exists(databaseConnStr) Then
             Dim dirs() As String = Directory.GetDirectories(databaseConnStr)
             If dirs IsNot Nothing Then
-               For Each dir In dirs
+               For Each dir As String In dirs
                   dir = dir.Substring(dir.LastIndexOf("\") + 1)
                   aList.Add(dir)
                Next
