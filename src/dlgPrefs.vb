@@ -216,6 +216,7 @@ Friend Class dlgPrefs
                         ' The old folder and everything in it is deleted only once the database
                         ' file is found at the new location.
                         If File.Exists(path2 & file1) Then
+                            gApp.RestartApplication(False)
 
                             ' Only after reporting success on the new path, we delete the old path. 
                             txtCurrentPath.Text = path2 & file1

@@ -399,6 +399,8 @@ Friend NotInheritable Class gApp
             filepath = gData.CreateDefaultDatabase()
             If filepath.Length > 0 Then
                oneTimeCreation = True
+               gData.CurrentDatabase = filepath
+               filepath = gData.CurrentDatabase
             End If
          End If
 
@@ -413,10 +415,17 @@ Friend NotInheritable Class gApp
          End If
 
          If filepath.Length > 0 Then
+            'hand the connection on to every data class before anything reads or writes
+            _connString = newConnString
+            gSettings._connString = _connString
+            gProjectList._connString = _connString
+            gProjectListItems._connString = _connString
+            gTimeclock._connString = _connString
+            gLinks._connString = _connString
+
             fMain.ShowCurrentPath(filepath) 'shows the data file path
 
             gData.AppLastOpenDatabase = filepath
-            _connString = gData.CurrentConnectionString
 
             results = filepath.Length > 0
             If results Then

@@ -12,8 +12,8 @@ Friend NotInheritable Class gTimeclock
   Private Shared _emptyTbl As DataTable = Nothing
 
   ''' <summary>
-  ''' Read once when the class is first used, so a later change to the current connection is not
-  ''' seen here; ExportTimeByDate reads gData.CurrentConnectionString directly instead.
+  ''' Read once when the class is first used; gApp.RestartApplication hands on the connection of
+  ''' each binder opened later. ExportTimeByDate reads gData.CurrentConnectionString directly.
   ''' </summary>
   Friend Shared _connString As String = gData.CurrentConnectionString
   Private Shared WithEvents _dlgForm As dlgForm = Nothing

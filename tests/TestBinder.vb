@@ -1,0 +1,21 @@
+''' <summary>
+''' Opens a new, empty binder the way Preferences > New does (create, make current, restart).
+''' </summary>
+Friend Module TestBinder
+
+    Friend Function OpenNewBinder(name As String) As String
+        Dim binderPath As String = Path.Combine(Path.GetTempPath(), "binders-" & Guid.NewGuid.ToString("N"), name, name & ".bdf")
+        Assert.True(gDataBDF.CreateDatabase(binderPath, True, False))
+        gData.CurrentDatabase = binderPath
+        Assert.True(gApp.RestartApplication(True))
+        Return binderPath
+    End Function
+
+    ''' <summary>The record files of a table in a binder (the table's schema file left out).</summary>
+    Friend Function TableRecords(binderPath As String, tableName As String) As String()
+        Dim folder As String = Path.Combine(Path.GetDirectoryName(binderPath), "_Data", tableName)
+        If Not Directory.Exists(folder) Then Return New String() {}
+        Return Directory.GetFiles(folder).Where(Function(f) Not f.EndsWith("_schema.txt")).Select(Function(f) File.ReadAllText(f)).ToArray
+    End Function
+
+End Module
