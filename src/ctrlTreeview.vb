@@ -422,7 +422,6 @@ Friend Class ctrlTreeview
                                                 ' document always has one child to select and edit.
                                                 If treeDesc.Length = 0 Then
                                                     treeDesc = "Enter Description"
-                                                    If nDocType.Length > 0 Then treeDesc = "(" & nDocType & ") " & treeDesc
                                                 End If
 
                                                 ParseDescription(treeDesc, toolTipTxt, nDocType)

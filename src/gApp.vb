@@ -161,8 +161,7 @@ Friend NotInheritable Class gApp
             Case TBL_BaseTable
                If recordKeyID.Length > 0 Then
                   'build filter string and try to get the baseKeyID for this record, just in case keyID is really the name and not the key itself
-                  recordKeyID = recordKeyID.Replace("'", "''")  'to fix ID's with tick mark in name
-                  filter = FLD_RECORDID & " = '" & recordKeyID & "'"
+                  filter = FLD_RECORDID & " = '" & recordKeyID.Replace("'", "''") & "'"  'to fix ID's with tick mark in name
                   recordKeyID = gTreeview.BaseKeyIDByName(recordKeyID)
                   If recordKeyID.Length > 0 Then filter &= " OR " & FLD_KEYID & " = '" & recordKeyID.Replace("'", "''") & "'"
                End If

@@ -476,7 +476,7 @@ Friend NotInheritable Class gDataBDF
             Dim dirs() As String = Directory.GetDirectories(databaseConnStr)
             If dirs IsNot Nothing Then
                For Each dir As String In dirs
-                  dir = dir.Substring(dir.LastIndexOf("\") + 1)
+                  dir = Path.GetFileName(dir)
                   aList.Add(dir)
                Next
                dirs = Nothing

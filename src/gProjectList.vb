@@ -233,8 +233,8 @@ Friend NotInheritable Class gProjectList
                             'should return the full path of a folder named after a record key
                             'strip out the trailing "\"
                             folderID = folderID.TrimEnd("\"c)
-                            'strip out everything up to the last "\"
-                            folderID = folderID.Substring(folderID.LastIndexOf("\") + 1)
+                            'keep only the folder's own name
+                            folderID = IO.Path.GetFileName(folderID)
                             'This should have left us only the 32-bit key for the Table record.
                             saveFolders.Add(folderID)
                             y += 1

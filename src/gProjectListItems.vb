@@ -20,8 +20,8 @@ Friend NotInheritable Class gProjectListItems
 
 
     ''' <summary>
-    ''' Read once when the class is first used. A later change to gData.CurrentConnectionString
-    ''' is not seen here.
+    ''' Read once when the class is first used; gApp.RestartApplication hands on the connection
+    ''' of each binder opened later.
     ''' </summary>
     Friend Shared _connString As String = gData.CurrentConnectionString
     ''' <summary>
@@ -281,8 +281,8 @@ Friend NotInheritable Class gProjectListItems
                         If parentName.Length > 0 Then
                             parentKeyID = gTreeview.BaseKeyIDByName(parentName)
                         End If
-                        ' CheckStorageFilepath returns filePath as given, so the chosen file
-                        ' stays where it is.
+                        ' CheckStorageFilepath copies the chosen file into the project's folder
+                        ' when the CopyFilesToDB setting is on.
                         If parentKeyID.Length > 0 Then path = CheckStorageFilepath(parentKeyID, path)
                         ctrlF.SetFieldValue(fldName, path, "")
                         ' A name the user already typed is kept; only an empty Document_Name
@@ -518,10 +518,10 @@ Friend NotInheritable Class gProjectListItems
                 ' Only run this code if we are updating the Parent Name
                 If oldParentName <> newParentName Then
                     oldParentName = oldParentName.Replace("'", "''")
-                    ' Selects rows whose RecordID equals the old parent name or whose
+                    ' Selects rows whose Project_Name equals the old parent name or whose
                     ' ParentKeyID already equals the key. Each matched row gets the key, the
                     ' new name and a fresh EditDate.
-                    filt = mData.FLD_RECORDID & " = '" & oldParentName & "' OR " & mData.FLD_PARENTKEY & " = '" & parentKeyID.Replace("'", "''") & "'"
+                    filt = _parentFldName & " = '" & oldParentName & "' OR " & mData.FLD_PARENTKEY & " = '" & parentKeyID.Replace("'", "''") & "'"
                     tbl = gData.ReadDataTable(_connString, _tableName, _fldNames, _fldTypes, filt, "", False)
                     If tbl IsNot Nothing Then
                         If tbl.Rows.Count > 0 Then
@@ -634,15 +634,26 @@ Friend NotInheritable Class gProjectListItems
 
     Private Shared Function CheckStorageFilepath(ByVal baseKeyID As String, ByVal filePath As String) As String
         ' Returns the file path to use for storing the document.
-        ' Files are kept in their current location.
+        ' With the system setting CopyFilesToDB = "1", a file from outside the project's folder is
+        ' copied into it, numbered when another file there has the same name; otherwise the file
+        ' is kept in its current location.
         Dim fpath As String = filePath
         Dim fileName As String = IO.Path.GetFileName(filePath)
         Dim projectFolder As String = gApp.AppFilesFolder(baseKeyID, False)
         Try
-            Dim storageFile = True
-            fpath = filePath
-            fpath = filePath
+            Dim inProjectFolder As Boolean = String.Equals(IO.Path.GetDirectoryName(filePath).Replace("/", "\").TrimEnd("\"c), projectFolder.Replace("/", "\").TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)
+            Dim storageFile = (gSettings.ReadSystemSetting("CopyFilesToDB") = "1") And projectFolder.Length > 0 And Not inProjectFolder
+            If storageFile Then
+                fpath = projectFolder & fileName
+                Dim copyNum As Integer = 1
+                Do While IO.File.Exists(fpath)
+                    copyNum += 1
+                    fpath = projectFolder & IO.Path.GetFileNameWithoutExtension(fileName) & " (" & copyNum.ToString & ")" & IO.Path.GetExtension(fileName)
+                Loop
+                IO.File.Copy(filePath, fpath)
+            End If
         Catch ex As Exception
+            fpath = filePath
             gUtils.WriteToLog(ex, True, "")
         End Try
         Return fpath
@@ -707,9 +718,9 @@ Friend NotInheritable Class gProjectListItems
                         Dim recordID As String = row(mData.FLD_RECORDID).ToString
                         fields.Add(recordID)
                     Next
+                    fields.Sort()
+                    selectedItems = gUtils.ShowCheckListBox(fields, "Recategorize Records", "Choose Which Records To Move to '" & currentCategory & "'.")
                 End If
-                fields.Sort()
-                selectedItems = gUtils.ShowCheckListBox(fields, "Recategorize Records", "Choose Which Records To Move to '" & currentCategory & "'.")
                 If selectedItems IsNot Nothing Then
                     If selectedItems.Count > 0 Then
 
@@ -868,7 +879,7 @@ Friend NotInheritable Class gProjectListItems
                         ' The path is a valid file name that does not currently exist.
                         IO.File.Copy(filepath, newFilePath)
                         filepath = newFilePath
-                        If docName.Length > 0 Then docName = System.IO.Path.GetFileName(newFilePath) Else docName &= " (COPY)"
+                        If docName.Length > 0 Then docName &= " (COPY)" Else docName = System.IO.Path.GetFileName(newFilePath)
                     End If
                     dRow.BeginEdit()
                     dRow(mData.FLD_KEYID) = mData.CreateUniqueID()

@@ -1,0 +1,109 @@
+Public Class DocumentsTests
+
+    Private Const Sample As String = "Food for Thought"
+
+    Private Function NewBinderWithSampleProject(name As String) As String
+        Dim binderPath As String = OpenNewBinder(name)
+        gProjectList.CreateSampleProject()
+        gTreeview.LoadData(Sample, True)
+        Return binderPath
+    End Function
+
+    Private Function WriteOutsideFile(fileName As String) As String
+        Dim filePath As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), fileName)
+        Directory.CreateDirectory(Path.GetDirectoryName(filePath))
+        File.WriteAllText(filePath, fileName)
+        Return filePath
+    End Function
+
+    Private Function Documents(filter As String) As DataRow()
+        Return gData.ReadDataTable(gData.CurrentConnectionString, gApp.TBL_ItemTable, "", "", filter, "", False).Rows.Cast(Of DataRow).ToArray
+    End Function
+
+    <Fact>
+    Public Sub AddedFilesAreCopiedIntoTheProjectFolderOnlyWhenCopyFilesToDBIsOn()
+        NewBinderWithSampleProject("Storage")
+        Dim projectFolder As String = gApp.AppFilesFolder(gTreeview.BaseKeyIDByName(Sample))
+        Dim first As String = WriteOutsideFile("Notes.txt")
+        Dim sameName As String = WriteOutsideFile("Notes.txt")
+        Dim inside As String = projectFolder & "Inside.txt"
+        File.WriteAllText(inside, "already stored")
+
+        gSettings.SaveSystemSetting("CopyFilesToDB", "1")
+        Assert.True(gApp.AddMultipleDocuments(New List(Of String) From {first, sameName, inside}, Sample, "Copied"))
+        Dim stored As String() = Documents("Document_Category = 'Copied'").Select(Function(r) r("Document_Path").ToString).OrderBy(Function(p) p).ToArray
+        Assert.Equal({inside, projectFolder & "Notes (2).txt", projectFolder & "Notes.txt"}, stored)
+        Assert.All(stored, Sub(p) Assert.True(File.Exists(p)))
+        Assert.True(File.Exists(first) And File.Exists(sameName))
+
+        gSettings.SaveSystemSetting("CopyFilesToDB", "0")
+        Dim kept As String = WriteOutsideFile("Kept.txt")
+        Assert.True(gApp.AddMultipleDocuments(New List(Of String) From {kept}, Sample, "Kept"))
+        Assert.Equal(kept, Documents("Document_Category = 'Kept'").Single()("Document_Path").ToString)
+    End Sub
+
+    <Fact>
+    Public Sub CleanupRemovesOnlyOrphanFolders()
+        NewBinderWithSampleProject("Cleanup")
+        Dim projectFolder As String = gApp.AppFilesFolder(gTreeview.BaseKeyIDByName(Sample))
+        Dim orphanFolder As String = gApp.AppFilesFolder("", True) & "NOPROJECTHASTHISKEY"
+        Directory.CreateDirectory(orphanFolder)
+
+        Using answers As New Dialogs(DialogResult.OK)
+            gApp.CleanupOrphanFiles()
+            Assert.Equal({"Cleanup Complete!"}, answers.MessageCaptions)
+        End Using
+
+        Assert.False(Directory.Exists(orphanFolder))
+        Assert.Equal(12, Directory.GetFiles(projectFolder).Length)
+    End Sub
+
+    <Fact>
+    Public Sub ProjectWithApostropheIsRenamedWithItsDocumentsAndDeleted()
+        OpenNewBinder("Rename")
+        Dim newName As String = "Bob's Jobs"
+        Dim fillProjectName = Sub(f As Form)
+                                  Dim editor As ctrlForm = f.Controls.OfType(Of ctrlForm).Single()
+                                  editor.SetFieldValue("Project_Name", newName)
+                                  editor.btnOK.PerformClick()
+                              End Sub
+        Using answers As New Dialogs(DialogResult.Yes, fillProjectName)
+            Assert.Equal(newName, gApp.AddEditRecord("", gApp.TBL_BaseTable, False))
+            gTreeview.LoadData(newName, True)
+            Assert.True(gApp.AddMultipleDocuments(New List(Of String) From {WriteOutsideFile("Plan.txt")}, newName, "Plans"))
+            ' a document linked to its project by name only
+            Dim plan As DataRow = Documents("Document_Name = 'Plan'").Single()
+            plan(FLD_PARENTKEY) = ""
+            gData.SaveDataRow(plan, gData.CurrentConnectionString, gApp.TBL_ItemTable, "", "", False)
+
+            newName = "Bob's New Jobs"
+            Assert.Equal(newName, gApp.AddEditRecord("Bob's Jobs", gApp.TBL_BaseTable, False))
+            Assert.Equal(newName, Documents("Document_Name = 'Plan'").Single()("Project_Name").ToString)
+
+            Assert.Equal("DELETED", gApp.AddEditRecord(newName, gApp.TBL_BaseTable, True))
+            Assert.False(answers.ErrorShown)
+        End Using
+        Assert.Empty(Documents("Document_Name = 'Plan'"))
+    End Sub
+
+    <Fact>
+    Public Sub MovingFilesToACategoryWithNothingToMoveShowsNoError()
+        NewBinderWithSampleProject("Recategorize")
+        Using answers As New Dialogs(DialogResult.OK)
+            For Each doc As DataRow In Documents("Document_Category <> 'Fruit'")
+                gApp.DocumentMoved(doc(FLD_KEYID).ToString, "Fruit")
+            Next
+            Assert.False(gApp.RecategorizeFiles(gTreeview.BaseKeyIDByName(Sample), "Fruit"))
+            Assert.Empty(answers.MessageCaptions)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopiedDocumentKeepsItsNameWithCopyAdded()
+        NewBinderWithSampleProject("CopyDoc")
+        Dim apples As DataRow = Documents("Document_Name = 'Apples'").Single()
+        Assert.Equal("Apples (COPY)", gApp.CopyItemRecord(apples(FLD_KEYID).ToString))
+        Assert.Equal(2, Documents("Document_Path LIKE '%Apples%'").Length)
+    End Sub
+
+End Class
