@@ -1789,7 +1789,7 @@ ExitFunction:
     End Sub
 
     ''' <summary>
-    ''' Returns the full list box for a listbox or checkedList.
+    ''' Returns the full list box for a listbox, combo box or checkedList.
     ''' </summary>
     ''' <param name="fldName">name of the control</param>
     ''' <returns></returns>
@@ -1803,8 +1803,8 @@ ExitFunction:
 
             If ctrl IsNot Nothing Then
                 ' For a checked list only the checked items are returned, or a single "" when none
-                ' are checked. A plain list returns all its items. Returns Nothing when no control
-                ' has this name.
+                ' are checked. A plain list or combo box returns all its items. Returns Nothing when
+                ' no control has this name.
                 If TypeOf (ctrl) Is CheckedListBox Then
                     Dim chklst As CheckedListBox = CType(ctrl, CheckedListBox)
                     If chklst IsNot Nothing Then
@@ -1818,14 +1818,12 @@ ExitFunction:
                             retList(0) = ""
                         End If
                     End If
-                ElseIf TypeOf (ctrl) Is ListBox Then
-                    Dim lst As ListBox = CType(ctrl, ListBox)
-                    If lst IsNot Nothing Then
-                        ReDim retList(lst.Items.Count - 1)
-                        For ctr = 0 To lst.Items.Count - 1
-                            retList(ctr) = lst.Items(ctr).ToString
-                        Next
-                    End If
+                ElseIf TypeOf (ctrl) Is ListBox Or TypeOf (ctrl) Is ComboBox Then
+                    Dim lstItems As IList = If(TypeOf (ctrl) Is ComboBox, CType(ctrl, ComboBox).Items, CType(ctrl, ListBox).Items)
+                    ReDim retList(lstItems.Count - 1)
+                    For ctr = 0 To lstItems.Count - 1
+                        retList(ctr) = lstItems(ctr).ToString
+                    Next
                 Else
                     'not a list control
                     ReDim retList(0)
@@ -2116,7 +2114,11 @@ ExitFunction:
         Try
             Dim txtBox As TextBox = CType(sender, TextBox)
             If txtBox IsNot Nothing Then
-                If Not txtBox.ReadOnly And txtBox.Enabled Then txtBox.Text = ShowCalendar(txtBox.Text)
+                If Not txtBox.ReadOnly And txtBox.Enabled Then
+                    ' Cancel returns "", which keeps the date in the box.
+                    Dim pickedDate As String = ShowCalendar(txtBox.Text)
+                    If pickedDate.Length > 0 Then txtBox.Text = pickedDate
+                End If
             End If
         Catch ex As Exception
             Call WriteToLog(ex, True)

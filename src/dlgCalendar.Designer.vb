@@ -89,6 +89,7 @@ Partial Class dlgCalendar
         Me.DoubleBuffered = True
         Me.Font = New System.Drawing.Font("Arial", 9.0!)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.MinimumSize = New System.Drawing.Size(260, 240)

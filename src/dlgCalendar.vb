@@ -41,9 +41,9 @@ Friend Class dlgCalendar
             End With
 
             If Me.ShowDialog() = DialogResult.OK Then
-                ' The value returned is the date last recorded by DateSelected, not SelectionEnd,
-                ' so only the start of a range comes back.
-                calDate = CStr(_lastSelection)
+                ' The value returned is the start of the selection, picked by mouse or keyboard,
+                ' not SelectionEnd, so only the start of a range comes back.
+                calDate = CStr(MonthCalendar1.SelectionStart)
             End If
 
         Catch ex As Exception

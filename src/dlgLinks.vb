@@ -368,8 +368,8 @@ Friend Class dlgLinks
         Try
             If SelectedLinkInfo(sLinkName, sLinkURL, sLinkUser, sLinkPwd) Then
                 If copyLinkName Then
-                    If sLinkName.Length > 0 Then
-                        Clipboard.SetText(sLinkName)
+                    If sLinkUser.Length > 0 Then
+                        Clipboard.SetText(sLinkUser)
                         Beep()
                     End If
 

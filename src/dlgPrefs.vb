@@ -65,7 +65,7 @@ Friend Class dlgPrefs
 
             chkOutlook.Checked = (SettingResult = "1")
 
-            txtProjectName.Text = gApp.CreateProjectName(True)
+            txtProjectName.Text = gApp.CreateProjectName(False)
 
             SettingResult = gUtils.UserPrefRead(_sectionKey, "ColorTheme", False)
             If SettingResult.Length = 0 Then

@@ -345,7 +345,7 @@ Friend Class dlgTable
                             '---------------------------------------------------------
 
                             ' NOW LOAD THE LIST
-                            If aList.Count > 0 Then
+                            If lng > -1 Then
                                 '------------------------------------------------
                                 ' SHOW A PROMPT TO SELECT A VALUE
                                 '------------------------------------------------

@@ -137,6 +137,10 @@ Friend Class dlgTimeclock
 
     End Sub
 
+    Private Sub cboTasks_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboTasks.SelectedIndexChanged, cboTasks.TextChanged
+        EnableDisableButtons()
+    End Sub
+
     Private Sub dtPick_ValueChanged(sender As Object, e As EventArgs) Handles dtPick.ValueChanged
         LoadTimeEntries()
     End Sub

@@ -108,6 +108,7 @@ Friend NotInheritable Class gLicense
             ElseIf regKey = "" Then
                 regKey = CreateUpdateDateKey("", numOfDays)
                 saveNewKey = True
+                IsEvalVersion = True
                 msg = "You have " & numOfDays.ToString & " days remaining for evaluating " & appName & ". " & productMsg & _
                       Environment.NewLine & "Or, if you've already purchased " & appName & ", you can enter the License Key displayed on your License Agreement."
 

@@ -52,7 +52,7 @@ Friend NotInheritable Class gSettings
    ' --------------------------------------------------------------------------
 
    ' Special filter information:
-   Private Shared _filterFields As String = "Task_Date|Task_Name" ' label is based on the first field's contents!
+   Private Shared _filterFields As String = "Setting_Name|IsActive" ' label is based on the first field's contents!
 
    ' --------------------------------------------------------------------------
    ' DESIGN FUNCTIONS:

@@ -144,6 +144,7 @@ Friend NotInheritable Class gTimeclock
             Dim nSave As Integer = gData.SaveDataRow(tblRow, _connString, _tableName, _fldNames, _fldTypes, isNewRecord, True)
             If nSave > 0 Then
               recordID = tblRow(FLD_RECORDID).ToString()
+              recordKeyID = tblRow(FLD_KEYID).ToString()
             End If
           End If
           ' Releasing the WithEvents field detaches its handlers, so later dialog events only
@@ -571,12 +572,13 @@ Friend NotInheritable Class gTimeclock
         Dim thisDT As String = CDate(thisDate).Year.ToString() & "-" & CDate(thisDate).Month.ToString.PadLeft(2, "0") & "-" & CDate(thisDate).Day.ToString.PadLeft(2, "0")
         dRow("Date_Text") = thisDT
 
-        'parse the hours, minutes and seconds from the time text, or build the time text from them
+        'the timer's own entries (no form) parse the hours, minutes and seconds from the time text;
+        'an entry edited in the form builds the time text from them
         thisDT = dRow("Time_Text").ToString()
         ' "1:05:30" gives 1 hour, 5 minutes and 30 seconds. Text without exactly three parts
         ' leaves the totals unchanged, and a non-numeric part makes CInt throw, which is logged
         ' and leaves recordValidated as passed in.
-        If thisDT.Length > 0 Then
+        If ctrlFrm Is Nothing And thisDT.Length > 0 Then
           Dim arr() As String = thisDT.Split(":")
           If arr.Length = 3 Then
             dRow("Total_Hours") = CInt(arr(0))

@@ -25,7 +25,8 @@ Friend Class Dialogs
                     MessageCaptions.Add(f.Text)
                     f.DialogResult = _answer
                 ElseIf _handler IsNot Nothing Then
-                    _handler(f)
+                    ' run after this tick, so dialogs the handler opens are answered too
+                    f.BeginInvoke(_handler, f)
                 End If
             End If
         Next
@@ -36,6 +37,12 @@ Friend Class Dialogs
             Return MessageCaptions.Contains("More Information")
         End Get
     End Property
+
+    ''' <summary>Types an answer into an InputBox and presses its OK button.</summary>
+    Friend Shared Sub AnswerInputBox(f As Form, answer As String)
+        f.Controls.OfType(Of TextBox).Single().Text = answer
+        f.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _timer.Stop()
