@@ -320,9 +320,8 @@ Friend Class dlgMailbox
                     If newFilePath.Length > 0 Then
                         For i = 0 To _fileNames.Count - 1
                             If _fileNames(i).ToString = s Then
-                                ' This copy does not overwrite either. An existing target raises
-                                ' an exception that is logged, and the Beep is skipped.
-                                File.Copy(_filePaths(i).ToString, newFilePath)
+                                ' The save dialog has already asked before replacing a file.
+                                File.Copy(_filePaths(i).ToString, newFilePath, True)
                                 Beep()
                                 Exit For
                             End If

@@ -1193,7 +1193,7 @@ Friend NotInheritable Class gOutlook
     ' would gain breaks too.
     Dim sParaMark As String = "##!!$$!!##"
     Dim bSkipFlag As Boolean = False
-    Dim iIdx As Integer = -1
+    Dim iIdx As Integer = 0
     Dim iLine As Integer = 0
     Dim iNext As Integer = 0
     Try
