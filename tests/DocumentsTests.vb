@@ -99,6 +99,25 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
+    Public Sub DocumentItsFolderAndAWebsiteOpenThroughTheDesktopOpener()
+        NewBinderWithSampleProject("Open")
+        Dim apples As DataRow = Documents("Document_Name = 'Apples'").Single()
+        Dim openerLog As String = Environment.GetEnvironmentVariable("XDG_OPEN_LOG")
+        Dim opened As New List(Of String) From {apples("Document_Path").ToString, Path.GetDirectoryName(apples("Document_Path").ToString) & "\", "http://example.com"}
+        If File.Exists(openerLog) Then opened.InsertRange(0, File.ReadAllLines(openerLog))
+
+        gApp.OpenEmailMailboxDocument(apples(FLD_KEYID).ToString, False, False, False)
+        gApp.OpenEmailMailboxDocument(apples(FLD_KEYID).ToString, False, False, True)
+        gUtils.OpenWebSite("example.com")
+
+        For waited As Integer = 1 To 50
+            If File.Exists(openerLog) AndAlso File.ReadAllLines(openerLog).Length >= opened.Count Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal(opened.OrderBy(Function(l) l), File.ReadAllLines(openerLog).OrderBy(Function(l) l))
+    End Sub
+
+    <Fact>
     Public Sub CopiedDocumentKeepsItsNameWithCopyAdded()
         NewBinderWithSampleProject("CopyDoc")
         Dim apples As DataRow = Documents("Document_Name = 'Apples'").Single()
