@@ -42,8 +42,8 @@ Partial Class dlgCalculator
         '
         'pnlKeys
         '
-        Me.pnlKeys.Location = New System.Drawing.Point(5, 64)
         Me.pnlKeys.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.pnlKeys.Location = New System.Drawing.Point(5, 64)
         Me.pnlKeys.Name = "pnlKeys"
         Me.pnlKeys.Size = New System.Drawing.Size(184, 214)
         Me.pnlKeys.TabIndex = 1

@@ -398,6 +398,7 @@ Friend NotInheritable Class gApp
             filepath = gData.CreateDefaultDatabase()
             If filepath.Length > 0 Then
                oneTimeCreation = True
+               'make the new binder current; reading it back builds its connection string
                gData.CurrentDatabase = filepath
                filepath = gData.CurrentDatabase
             End If

@@ -6,8 +6,8 @@ Imports baseCode8a.gUtils
 Friend NotInheritable Class gLinks
     Private Shared _emptyTbl As System.Data.DataTable = Nothing
     ''' <summary>
-    ''' This is read once, when the class is first used. Later changes to
-    ''' gData.CurrentConnectionString are not picked up here.
+    ''' This is read once, when the class is first used; gApp.RestartApplication hands on the
+    ''' connection of each binder opened later.
     ''' </summary>
     Friend Shared _connString As String = gData.CurrentConnectionString
     ''' <summary>
