@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 Public Class StartTests
 
     <Fact>
@@ -13,13 +11,11 @@ Public Class StartTests
             End If
         Next
         Assert.True(created >= 14, created.ToString)
-    End Sub
 
-    <Fact>
-    Public Sub MainToolbarShowsItsButtons()
-        Using f As New fMain
-            Assert.NotNull(f.picPrefs.BackgroundImage)
-            Assert.NotNull(f.Icon)
+        ' the main window's toolbar buttons are pictures: each needs its image to be seen
+        Using main As New fMain
+            Assert.All({main.picLogo, main.picPrefs, main.picTimeclock, main.picLinks, main.picOutlook, main.picMailbox}, Sub(p) Assert.NotNull(p.BackgroundImage))
+            Assert.NotNull(main.Icon)
         End Using
     End Sub
 
