@@ -1421,7 +1421,8 @@ Friend Class ctrlForm
                     .Height = txtHeight
                 Else
                     .AcceptsReturn = False
-                    .Multiline = True
+                    ' A multiline box ignores PasswordChar, so a password field stays single-line.
+                    .Multiline = Not isPassword
                     .AcceptsTab = False
                     .WordWrap = False
                     ' The length limit and the remaining-count handlers are added only for a

@@ -46,6 +46,7 @@ Partial Class ctrlTreeview
         Me.miUpdateCategory = New System.Windows.Forms.ToolStripMenuItem()
         Me.miUpdateDesc = New System.Windows.Forms.ToolStripMenuItem()
         Me.miN1EditDoc = New System.Windows.Forms.ToolStripMenuItem()
+        Me.miN1CopyDoc = New System.Windows.Forms.ToolStripMenuItem()
         Me.miN1MoveCats = New System.Windows.Forms.ToolStripMenuItem()
         Me.miN1RemoveDoc = New System.Windows.Forms.ToolStripMenuItem()
         Me.sepFile2 = New System.Windows.Forms.ToolStripSeparator()
@@ -199,10 +200,10 @@ Partial Class ctrlTreeview
         'mnuNode1
         '
         Me.mnuNode1.Font = New System.Drawing.Font("Arial", 9.0!)
-        Me.mnuNode1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miN1AddMultDoc, Me.sepImage1, Me.miClipboard, Me.miAddOutlookMsg, Me.miN1OpenMsg, Me.sepFile1, Me.miUpdateCategory, Me.miUpdateDesc, Me.miN1EditDoc, Me.miN1MoveCats, Me.miN1RemoveDoc, Me.sepFile2, Me.miN1EmailDoc, Me.miN1Mailbox, Me.miFileLocation})
+        Me.mnuNode1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miN1AddMultDoc, Me.sepImage1, Me.miClipboard, Me.miAddOutlookMsg, Me.miN1OpenMsg, Me.sepFile1, Me.miUpdateCategory, Me.miUpdateDesc, Me.miN1EditDoc, Me.miN1CopyDoc, Me.miN1MoveCats, Me.miN1RemoveDoc, Me.sepFile2, Me.miN1EmailDoc, Me.miN1Mailbox, Me.miFileLocation})
         Me.mnuNode1.Name = "mnuNode1"
         Me.mnuNode1.ShowImageMargin = False
-        Me.mnuNode1.Size = New System.Drawing.Size(236, 286)
+        Me.mnuNode1.Size = New System.Drawing.Size(236, 308)
         '
         'miN1AddMultDoc
         '
@@ -274,6 +275,12 @@ Partial Class ctrlTreeview
         Me.miN1EditDoc.Name = "miN1EditDoc"
         Me.miN1EditDoc.Size = New System.Drawing.Size(235, 22)
         Me.miN1EditDoc.Text = "Edit File Info"
+        '
+        'miN1CopyDoc
+        '
+        Me.miN1CopyDoc.Name = "miN1CopyDoc"
+        Me.miN1CopyDoc.Size = New System.Drawing.Size(235, 22)
+        Me.miN1CopyDoc.Text = "Copy File"
         '
         'miN1MoveCats
         '
@@ -471,6 +478,7 @@ Partial Class ctrlTreeview
     Friend WithEvents miN1EmailDoc As ToolStripMenuItem
     Friend WithEvents miN1AddMultDoc As ToolStripMenuItem
     Friend WithEvents miN1EditDoc As ToolStripMenuItem
+    Friend WithEvents miN1CopyDoc As ToolStripMenuItem
     Friend WithEvents miN1RemoveDoc As ToolStripMenuItem
     Friend WithEvents sepFile2 As ToolStripSeparator
     Friend WithEvents btnColors As PictureBox

@@ -866,6 +866,7 @@ Friend Class ctrlTreeview
                     Me.sepFile1.Visible = isDoc
                     Me.sepFile2.Visible = isDoc
                     Me.miN1EditDoc.Visible = isDoc
+                    Me.miN1CopyDoc.Visible = isDoc
                     Me.miN1RemoveDoc.Visible = isDoc
                     Me.miN1EmailDoc.Visible = isDoc
                     Me.miN1Mailbox.Visible = isDoc
@@ -1040,6 +1041,13 @@ Friend Class ctrlTreeview
 
     Private Sub miN1EditDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miN1EditDoc.Click
         AddEditOrRemoveDocument(False, False)
+    End Sub
+
+    Private Sub miN1CopyDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miN1CopyDoc.Click
+        Dim selectedNodeKeyID As String = SelectedRecordKeyID()
+        If selectedNodeKeyID.Length > 0 Then
+            RaiseEvent _DataCopyRecord(selectedNodeKeyID)
+        End If
     End Sub
 
     Private Sub miN1RemoveDoc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miN1RemoveDoc.Click

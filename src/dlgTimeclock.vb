@@ -332,7 +332,7 @@ Friend Class dlgTimeclock
                 If recID.Length > 0 Then
 
                     ' The full list text of the entry is used as the RecordID value.
-                    Dim recFilter As String = "RecordID = '" & recID & "'"
+                    Dim recFilter As String = "RecordID = '" & recID.Replace("'", "''") & "'"
 
                     Dim results As String = ""
                     Dim successCode As Boolean = False

@@ -22,4 +22,19 @@ Public Class ToolsTests
         clock.Close()
     End Sub
 
+    <Fact>
+    Public Sub EntryWithAnApostropheIsDeleted()
+        Dim binderPath As String = OpenNewBinder("Apostrophe")
+        Assert.True(gTimeclock.AddTimeEntry("O'Brien call", Date.Today, "00:10:00", Date.Now, Date.Now))
+        Dim clock As New dlgTimeclock
+        clock.ShowTimeClock()
+        clock.lstTasks.SelectedIndex = 0
+        Using answers As New Dialogs(DialogResult.Yes)
+            clock.miDeleteEntry.PerformClick()
+        End Using
+        Assert.Empty(clock.lstTasks.Items)
+        Assert.Empty(TableRecords(binderPath, gApp.TBL_Timeclock))
+        clock.Close()
+    End Sub
+
 End Class
