@@ -182,6 +182,7 @@ Friend Class dlgPrefs
                 ' Restart the application.
                 gApp.RestartApplication(isNewDatabase)
                 txtCurrentPath.Text = gData.CurrentDatabase
+                txtProjectName.Text = gApp.CreateProjectName(False)
             End If
 
         Catch ex As Exception
@@ -216,6 +217,9 @@ Friend Class dlgPrefs
                         ' The old folder and everything in it is deleted only once the database
                         ' file is found at the new location.
                         If File.Exists(path2 & file1) Then
+                            ' Documents stored in the old folder now point at their copies,
+                            ' before the tree reads them.
+                            gProjectListItems.MoveDocumentPaths(gData.CreateConnectionString(path2 & file1), path1, path2)
                             gApp.RestartApplication(False)
 
                             ' Only after reporting success on the new path, we delete the old path. 
@@ -261,6 +265,8 @@ Friend Class dlgPrefs
                     End If
 
                     ' Zips the whole folder that holds the database, not only the database file.
+                    ' An existing file of that name is replaced, as the save dialog asked.
+                    If System.IO.File.Exists(zip2) Then System.IO.File.Delete(zip2)
                     System.IO.Compression.ZipFile.CreateFromDirectory(path1, zip2)
                     Dim msg2 As String = ""
                     ' Success is judged only by the zip file existing afterwards.

@@ -948,9 +948,9 @@ Friend NotInheritable Class gProjectListItems
                                 tbl.Rows(i)(mData.FLD_KEYID) = mData.CreateUniqueID()
                                 tbl.Rows(i)("Project_Name") = copyToBaseName
                                 tbl.Rows(i)(mData.FLD_PARENTKEY) = copyToBaseKey
-                                ' The path is kept as is: both the source and the new record
-                                ' point at the same file, and no file is copied here.
-                                tbl.Rows(i)("Document_Path") = filepath
+                                ' The new record gets its own file in the new project's folder,
+                                ' stored the way added files are.
+                                tbl.Rows(i)("Document_Path") = CheckStorageFilepath(copyToBaseKey, filepath)
                                 tbl.Rows(i).EndEdit()
                                 Dim rows As Integer = ValidateAndSaveDataRow(tbl.Rows(i), False)
                                 If rows > 0 Then iRecords += 1
@@ -964,6 +964,35 @@ Friend NotInheritable Class gProjectListItems
             gUtils.WriteToLog(ex, True, "")
             ' -1 separates a failure from a run that copied zero records.
             rowsAffected = -1
+        Finally
+            tbl = Nothing
+        End Try
+        Return rowsAffected
+    End Function
+
+    Friend Shared Function MoveDocumentPaths(ByVal connString As String, ByVal oldFolder As String, ByVal newFolder As String) As Integer
+        ' Called when the binder folder is moved: every document stored inside oldFolder is
+        ' pointed at the same file inside newFolder, and paths elsewhere are kept. Stored paths
+        ' may mix "/" and "\", so they are compared with "\" only, ignoring case.
+        Dim rowsAffected As Integer = 0
+        Dim tbl As DataTable = Nothing
+        Dim oldPrefix As String = oldFolder.Replace("/", "\").TrimEnd("\"c) & "\"
+        Dim newPrefix As String = newFolder.TrimEnd("\"c, "/"c) & "\"
+        Try
+            tbl = gData.ReadDataTable(connString, _tableName, _fldNames, _fldTypes, "", "", False)
+            If tbl IsNot Nothing Then
+                For Each dRow As DataRow In tbl.Rows
+                    Dim filepath As String = dRow("Document_Path").ToString
+                    If filepath.Replace("/", "\").StartsWith(oldPrefix, StringComparison.OrdinalIgnoreCase) Then
+                        dRow.BeginEdit()
+                        dRow("Document_Path") = newPrefix & filepath.Substring(oldPrefix.Length)
+                        dRow.EndEdit()
+                        If gData.SaveDataRow(dRow, connString, _tableName, _fldNames, _fldTypes, False, True) > 0 Then rowsAffected += 1
+                    End If
+                Next
+            End If
+        Catch ex As Exception
+            gUtils.WriteToLog(ex, True, "")
         Finally
             tbl = Nothing
         End Try

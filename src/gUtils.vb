@@ -1748,6 +1748,8 @@ Friend Module gUtils
                     Dim firstMsg As String = "Log File Created by " & userName _
                         & System.DateTime.Now.ToShortDateString & " " _
                         & System.DateTime.Now.ToShortTimeString()
+                    ' On a first start the user folder does not exist yet.
+                    Directory.CreateDirectory(UserFolderPath())
                     File.AppendAllText(_logFilePath, firstMsg & _nLine & _break & _nLine)
                 End If
             End If

@@ -118,11 +118,56 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub CopiedDocumentKeepsItsNameWithCopyAdded()
+    Public Sub CopyFileFromTheDocumentMenuAddsACopyWithItsOwnFile()
         NewBinderWithSampleProject("CopyDoc")
         Dim apples As DataRow = Documents("Document_Name = 'Apples'").Single()
-        Assert.Equal("Apples (COPY)", gApp.CopyItemRecord(apples(FLD_KEYID).ToString))
-        Assert.Equal(2, Documents("Document_Path LIKE '%Apples%'").Length)
+        Dim tree As ctrlTreeview = Global.baseCode8a.My.MyProject.Forms.fMain.Controls.OfType(Of ctrlTreeview).Single()
+        tree.TreeView1.SelectedNode = tree.TreeView1.Nodes.Find(apples(FLD_KEYID).ToString, True).First()
+
+        tree.miN1CopyDoc.PerformClick()
+
+        Dim copy As DataRow = Documents("Document_Name = 'Apples (COPY)'").Single()
+        Assert.NotEqual(apples("Document_Path").ToString, copy("Document_Path").ToString)
+        Assert.True(File.Exists(copy("Document_Path").ToString))
+    End Sub
+
+    <Fact>
+    Public Sub CopiedProjectKeepsItsDocumentsAfterTheOriginalIsDeletedAndCleanedUp()
+        NewBinderWithSampleProject("CopyProject")
+        gSettings.SaveSystemSetting("CopyFilesToDB", "1")
+        Using answers As New Dialogs(DialogResult.Yes, Sub(f) Dialogs.AnswerInputBox(f, "Second Helping"))
+            Assert.Equal("Second Helping", gApp.CopyBaseRecord(Sample))
+            Assert.Equal("DELETED", gApp.AddEditRecord(Sample, gApp.TBL_BaseTable, True))
+            gApp.CleanupOrphanFiles()
+            Assert.False(answers.ErrorShown)
+        End Using
+
+        Dim copied As DataRow() = Documents("Project_Name = 'Second Helping'")
+        Assert.Equal(12, copied.Length)
+        Assert.All(copied, Sub(d) Assert.True(File.Exists(d("Document_Path").ToString)))
+    End Sub
+
+    <Fact>
+    Public Sub MovedBinderPointsItsOwnDocumentsAtTheMovedFolder()
+        Dim binderPath As String = NewBinderWithSampleProject("Moving")
+        Dim outside As String = WriteOutsideFile("Outside.txt")
+        gSettings.SaveSystemSetting("CopyFilesToDB", "0")
+        Assert.True(gApp.AddMultipleDocuments(New List(Of String) From {outside}, Sample, "Outside"))
+        ' the folders as btnMove_Click has them: the binder's folder and the picked folder
+        Dim oldFolder As String = Path.GetDirectoryName(binderPath) & "\"
+        Dim newFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"), "Moved") & "\"
+        Assert.True(gUtils.CopyDirectory(oldFolder, newFolder))
+        Dim newBinder As String = newFolder & Path.GetFileName(binderPath)
+
+        Assert.Equal(12, gProjectListItems.MoveDocumentPaths(gData.CreateConnectionString(newBinder), oldFolder, newFolder))
+
+        gData.CurrentDatabase = newBinder
+        Assert.True(gApp.RestartApplication(False))
+        Assert.Equal(outside, Documents("Document_Category = 'Outside'").Single()("Document_Path").ToString)
+        Dim moved As String() = Documents("Document_Category <> 'Outside'").Select(Function(d) d("Document_Path").ToString).ToArray
+        Assert.Equal(12, moved.Length)
+        Assert.All(moved, Sub(p) Assert.StartsWith(newFolder, p))
+        Assert.All(moved, Sub(p) Assert.True(File.Exists(p)))
     End Sub
 
 End Class
