@@ -632,17 +632,17 @@ Friend NotInheritable Class gProjectListItems
         Return rtn
     End Function
 
-    Private Shared Function CheckStorageFilepath(ByVal baseKeyID As String, ByVal filePath As String) As String
+    Private Shared Function CheckStorageFilepath(ByVal baseKeyID As String, ByVal filePath As String, Optional ByVal forceCopy As Boolean = False) As String
         ' Returns the file path to use for storing the document.
-        ' With the system setting CopyFilesToDB = "1", a file from outside the project's folder is
-        ' copied into it, numbered when another file there has the same name; otherwise the file
-        ' is kept in its current location.
+        ' With the system setting CopyFilesToDB = "1", or with forceCopy, a file from outside the
+        ' project's folder is copied into it, numbered when another file there has the same name;
+        ' otherwise the file is kept in its current location.
         Dim fpath As String = filePath
         Dim fileName As String = IO.Path.GetFileName(filePath)
         Dim projectFolder As String = gApp.AppFilesFolder(baseKeyID, False)
         Try
             Dim inProjectFolder As Boolean = String.Equals(IO.Path.GetDirectoryName(filePath).Replace("/", "\").TrimEnd("\"c), projectFolder.Replace("/", "\").TrimEnd("\"c), StringComparison.OrdinalIgnoreCase)
-            Dim storageFile = (gSettings.ReadSystemSetting("CopyFilesToDB") = "1") And projectFolder.Length > 0 And Not inProjectFolder
+            Dim storageFile = (forceCopy Or gSettings.ReadSystemSetting("CopyFilesToDB") = "1") And projectFolder.Length > 0 And Not inProjectFolder
             If storageFile Then
                 fpath = projectFolder & fileName
                 Dim copyNum As Integer = 1
@@ -930,12 +930,14 @@ Friend NotInheritable Class gProjectListItems
                         For i = 0 To tbl.Rows.Count - 1
                             copyThisItem = True
                             Dim filepath As String = tbl.Rows(i)("Document_Path").ToString
+                            ' Stored paths may mix "/" and "\", so they are compared with "\" only.
+                            Dim inAppFolder As Boolean = filepath.Replace("/", "\").StartsWith(appFolder.Replace("/", "\"), StringComparison.OrdinalIgnoreCase)
                             If IO.File.Exists(filepath) Then
                                 ' Compared case-insensitively as a prefix. Files under the app
                                 ' folder are copied only when the preference allows it. Files
                                 ' elsewhere are always copied, and files that no longer exist
                                 ' are never copied.
-                                If filepath.ToLower.StartsWith(appFolder.ToLower) Then
+                                If inAppFolder Then
                                     ' Determine whether we should copy an internal file
                                     copyThisItem = CopyExternalFiles
                                 End If
@@ -948,9 +950,10 @@ Friend NotInheritable Class gProjectListItems
                                 tbl.Rows(i)(mData.FLD_KEYID) = mData.CreateUniqueID()
                                 tbl.Rows(i)("Project_Name") = copyToBaseName
                                 tbl.Rows(i)(mData.FLD_PARENTKEY) = copyToBaseKey
-                                ' The new record gets its own file in the new project's folder,
-                                ' stored the way added files are.
-                                tbl.Rows(i)("Document_Path") = CheckStorageFilepath(copyToBaseKey, filepath)
+                                ' A file under the app folder belongs to the original project, so
+                                ' the new record always gets its own copy in the new project's
+                                ' folder; a file elsewhere is stored the way added files are.
+                                tbl.Rows(i)("Document_Path") = CheckStorageFilepath(copyToBaseKey, filepath, inAppFolder)
                                 tbl.Rows(i).EndEdit()
                                 Dim rows As Integer = ValidateAndSaveDataRow(tbl.Rows(i), False)
                                 If rows > 0 Then iRecords += 1

@@ -134,7 +134,9 @@ Public Class DocumentsTests
     <Fact>
     Public Sub CopiedProjectKeepsItsDocumentsAfterTheOriginalIsDeletedAndCleanedUp()
         NewBinderWithSampleProject("CopyProject")
-        gSettings.SaveSystemSetting("CopyFilesToDB", "1")
+        gSettings.SaveSystemSetting("CopyFilesToDB", "0")
+        Dim outside As String = WriteOutsideFile("Linked.txt")
+        Assert.True(gApp.AddMultipleDocuments(New List(Of String) From {outside}, Sample, "Outside"))
         Using answers As New Dialogs(DialogResult.Yes, Sub(f) Dialogs.AnswerInputBox(f, "Second Helping"))
             Assert.Equal("Second Helping", gApp.CopyBaseRecord(Sample))
             Assert.Equal("DELETED", gApp.AddEditRecord(Sample, gApp.TBL_BaseTable, True))
@@ -143,8 +145,9 @@ Public Class DocumentsTests
         End Using
 
         Dim copied As DataRow() = Documents("Project_Name = 'Second Helping'")
-        Assert.Equal(12, copied.Length)
+        Assert.Equal(13, copied.Length)
         Assert.All(copied, Sub(d) Assert.True(File.Exists(d("Document_Path").ToString)))
+        Assert.Equal(outside, copied.Single(Function(d) d("Document_Category").ToString = "Outside")("Document_Path").ToString)
     End Sub
 
     <Fact>
