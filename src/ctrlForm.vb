@@ -194,6 +194,8 @@ Friend Class ctrlForm
 
         Try
             If designText.Length > 0 Then
+                ' A form already shown saves its settings under its own table first.
+                If _isLoaded Then Call ClearControl()
                 'reset collapse field list
                 _collapseFlds = New List(Of String)
                 pnlForm.AutoScroll = False
@@ -1436,7 +1438,9 @@ Friend Class ctrlForm
                                     fldLength /= 3
                                 End If
                                 .MaxLength = CInt(fldLength)
-                                AddHandler ctrl.KeyDown, AddressOf TextBoxKeyDown
+                                ' After the key, so the count is current and Delete or the arrows
+                                ' still work in a full box.
+                                AddHandler ctrl.KeyUp, AddressOf TextBoxKeyDown
                                 AddHandler ctrl.Leave, AddressOf TextBoxLostFocus
                             End If
                         End If
@@ -1703,7 +1707,7 @@ ExitFunction:
                         Exit Sub
                     End If
 
-                    ctrHeightChange = ctrl.Height - oHeight + 2
+                    ctrHeightChange = ctrl.Height - oHeight
 
                     'adjust controls below this one
                     Dim startTop As Integer = 0
@@ -1942,7 +1946,7 @@ ExitFunction:
                 fldName = ctrl.Name
                 fldValue = "No"
                 If ctrl.Checked Then fldValue = "Yes"
-            ElseIf TypeOf (sender) Is ListBox Then
+            ElseIf TypeOf (sender) Is ListBox And Not TypeOf (sender) Is CheckedListBox Then
                 Dim ctrl As ListBox = CType(sender, ListBox)
                 fldName = ctrl.Name
                 If ctrl.SelectedIndex > -1 Then fldValue = ctrl.SelectedItem.ToString
@@ -2296,10 +2300,12 @@ ExitFunction:
                     Dim chklst As CheckedListBox = CType(ctrl, CheckedListBox)
                     If chklst IsNot Nothing Then
                         Dim newVal As String = fldValue.ToString
-                        ' An empty value leaves the current checks as they are. Values missing
-                        ' from the list are added, each listed value is checked, and items already
-                        ' checked stay checked. This routine never unchecks. Example: "a|b" checks
-                        ' a and b.
+                        ' The checks of the record shown before are cleared, so an empty value
+                        ' leaves nothing checked. Values missing from the list are added and each
+                        ' listed value is checked. Example: "a|b" checks a and b only.
+                        For ctr = 0 To chklst.Items.Count - 1
+                            chklst.SetItemChecked(ctr, False)
+                        Next
                         If newVal.Length > 0 Then
                             Dim lst() As String = Nothing
                             If fldValue.ToString.Contains("|") Then
@@ -2565,8 +2571,9 @@ ExitFunction:
 
                     Dim lbl As Control = FindMyControl("lbl" & strFld)
                     ' The first button row is the label top minus 6, matching the placement in
-                    ' AddButtons. Example: a label moved to 108 gives buttons at 102.
-                    If lbl IsNot Nothing Then iTop = lbl.Top - 6
+                    ' AddButtons. Example: a label moved to 108 gives buttons at 102. A field
+                    ' without a label keeps the row of its first button.
+                    If lbl IsNot Nothing Then iTop = lbl.Top - 6 Else iTop = FindMyControl(strFld & "_0").Top
 
                     lineCtr = lines.GetUpperBound(0)
                     Dim btn As Control = FindMyControl(strFld & "_" & lineCtr.ToString)
@@ -2583,11 +2590,11 @@ ExitFunction:
                         Dim sz As Size = TextRenderer.MeasureText(lines(lineCtr), Me.pnlForm.Font)
                         If sz.Width > buttonWidth Then buttonWidth = sz.Width
                     Next
-                    buttonWidth += 6
+                    buttonWidth += 10
 
                     For lineCtr = 0 To lines.GetUpperBound(0)
-                        ' Same wrap rule as AddButtons.
-                        Dim btnTotalWidth As Integer = btnLeftStart + buttonWidth + 4
+                        ' Same width and wrap rule as AddButtons.
+                        Dim btnTotalWidth As Integer = btnLeftStart + buttonWidth + 6
                         If blnHasCollExpBtns Then btnTotalWidth += 56
                         If btnTotalWidth > fldWidth Then
                             btnLeftStart = _defLeftBtn
@@ -2643,6 +2650,7 @@ ExitFunction:
         ' left edge to white at the right.
         Dim lg As New LinearGradientBrush(New Point(0, 0), New Point(pnlForm.Width, 0), _backcolorDark, _backcolorLight)
         g.FillRectangle(lg, pnlForm.ClientRectangle)
+        lg.Dispose()
     End Sub
 
     ''' <summary>

@@ -226,6 +226,7 @@ Friend Class ctrlImage
           If imageData.Length > 1 Then
             Dim memStream As New MemoryStream
             memStream.Write(imageData, 0, imageData.Length)
+            memStream.Position = 0
             LoadSelectedImageFromMemoryStream(memStream)
             blankImage = False
             memStream.Close()
@@ -407,7 +408,7 @@ Friend Class ctrlImage
         _lastPath = fn
         LookupSettings()
         LoadSelectedImage()
-        RaiseEvent _ImageChanged(True, Me.Name)
+        RaiseEvent _ImageChanged(False, Me.Name)
         RaiseEvent _ValueChanged(Me, Nothing)
       End If
     Catch ex As Exception
@@ -698,7 +699,7 @@ Friend Class ctrlImage
           btnShowClipper.Enabled = True
           LookupSettings()
           LoadSelectedImage()
-          RaiseEvent _ImageChanged(True, Me.Name)
+          RaiseEvent _ImageChanged(False, Me.Name)
           RaiseEvent _ValueChanged(Me, Nothing)
         End If
       End If
@@ -720,7 +721,7 @@ Friend Class ctrlImage
         picMeasure.Image.Save(_imageFileName)
         LookupSettings()
         LoadSelectedImage()
-        RaiseEvent _ImageChanged(True, Me.Name)
+        RaiseEvent _ImageChanged(False, Me.Name)
         RaiseEvent _ValueChanged(Me, Nothing)
       End If
     Catch ex As Exception

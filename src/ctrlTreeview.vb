@@ -818,7 +818,7 @@ Friend Class ctrlTreeview
         _dropTimer.Enabled = True
     End Sub
 
-    Private Sub lblDrop_MouseLeave(sender As Object, e As EventArgs) Handles lblDrop.MouseLeave
+    Private Sub lblDrop_MouseLeave(sender As Object, e As EventArgs) Handles lblDrop.MouseLeave, lblDrop.DragLeave
         Me.lblDrop.BackColor = Color.White
         _dropTimer.Enabled = False
     End Sub
@@ -978,9 +978,11 @@ Friend Class ctrlTreeview
                     .Image = My.Computer.Clipboard.GetImage
                     If .Image IsNot Nothing Then
                         filePath &= fName
-                        .Image.Save(filePath)
+                        .Image.Save(filePath, System.Drawing.Imaging.ImageFormat.Bmp)
                         If File.Exists(filePath) Then fileList.Add(filePath)
+                        .Image.Dispose()
                     End If
+                    .Dispose()
                 End With
             ElseIf isText Then
                 Dim nText As String = My.Computer.Clipboard.GetText

@@ -23,9 +23,9 @@ Friend Class ctrlWait
 
     End If
 
-    ' An empty message hides the bar and the control and repaints the parent form. Any other text
+    ' An empty or missing message hides the bar and the control and repaints the parent form. Any other text
     ' shows both and repaints at once, so it appears before long work starts.
-    If waitMessage.Length > 0 Then
+    If Len(waitMessage) > 0 Then
       Me.pBar1.Enabled = True
       Me.pBar1.Visible = True
 

@@ -499,6 +499,7 @@ Friend Class dlgLinks
                                              _backcolorDark, _
                                              _backcolorLight)
             g.FillRectangle(b, Me.ClientRectangle)
+            b.Dispose()
         End If
 
     End Sub

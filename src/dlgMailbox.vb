@@ -202,16 +202,14 @@ Friend Class dlgMailbox
                         ' and clears.
                         Do Until Not .Items.Contains(s)
                             _fileCtr += 1
-                            sFname = sFname & "_" & _fileCtr.ToString & sExt
-                            s = sFname
+                            s = sFname & "_" & _fileCtr.ToString & sExt
                         Loop
 
                         Dim newFile As String = sTempDir & s
 
-                        ' File.Copy does not overwrite. If the temp name already exists on disk,
-                        ' the exception is logged and the rest of this batch of paths is skipped.
+                        ' A copy left on disk from an item removed or cleared before is replaced.
                         If Not sSource = newFile Then
-                            File.Copy(sSource, newFile)
+                            File.Copy(sSource, newFile, True)
                         End If
 
                         If Not .Items.Contains(s) Then
@@ -433,10 +431,10 @@ Friend Class dlgMailbox
                 If .SelectedIndex > -1 Then
 
                     Dim s As String = .SelectedItem.ToString
-                    ' This requires the name to contain a dot, because LastIndexOf returns -1
-                    ' otherwise and Substring throws. For "report.pdf" the prompt offers "report".
-                    Dim sExt As String = s.Substring(s.LastIndexOf("."c))
-                    Dim newName As String = InputBox("Enter the new name for this file", "Rename File", s.Replace(sExt, ""))
+                    ' For "report.pdf" the prompt offers "report"; a name without a dot is offered
+                    ' whole.
+                    Dim sExt As String = Path.GetExtension(s)
+                    Dim newName As String = InputBox("Enter the new name for this file", "Rename File", s.Substring(0, s.Length - sExt.Length))
 
                     If newName.Length > 0 Then
                         Dim i As Integer = 0
@@ -462,8 +460,10 @@ Friend Class dlgMailbox
                                 sPath = sPath & newName
 
                                 ' A rename is a copy under the new name in the same temp folder.
-                                ' Any file already there is deleted first, and the old copy is
-                                ' left on disk.
+                                ' A name already listed, this item's own or another's, keeps its
+                                ' copy. Any other file already there is deleted first, and the old
+                                ' copy is left on disk.
+                                If _fileNames.Contains(newName) Then Exit For
                                 If File.Exists(sPath) Then
                                     File.Delete(sPath)
                                 End If
@@ -655,6 +655,7 @@ Friend Class dlgMailbox
             Dim lgBrush As New System.Drawing.Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(Me.Width, 0), _backcolorDark, _backcolorLight)
 
             g.FillRectangle(lgBrush, Me.ClientRectangle)
+            lgBrush.Dispose()
         End If
 
     End Sub

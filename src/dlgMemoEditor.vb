@@ -511,6 +511,7 @@ Friend Class dlgMemoEditor
     Dim lgBrush As New LinearGradientBrush(New Point(0, 0), New Point(Me.Width, 0),
             _backcolorDark, _backcolorLight)
     g.FillRectangle(lgBrush, Me.ClientRectangle)
+    lgBrush.Dispose()
 
   End Sub
 

@@ -120,6 +120,8 @@ Class dlgOutlook
     End Sub
     Private Sub LocateMeSave()
         On Error Resume Next
+        ' A minimized form's size and place are not kept, so the next open is not off screen.
+        If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         Dim item As String =
             Me.Width.ToString & "|" &
             Me.Height.ToString & "|" &
@@ -635,6 +637,8 @@ Class dlgOutlook
 
             End If
         Catch ex As Exception
+            ShowProgressBar(False)
+            WriteToLog(ex, True, "")
         End Try
     End Sub
 
@@ -931,6 +935,7 @@ Class dlgOutlook
             ' white.
             Dim LGB As New LinearGradientBrush(New Point(0, 0), New Point(Me.Width, 0), _backcolorDark, _backcolorLight)
             g.FillRectangle(LGB, Me.ClientRectangle)
+            LGB.Dispose()
 
         End If
 

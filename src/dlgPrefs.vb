@@ -119,9 +119,12 @@ Friend Class dlgPrefs
                 gSettings.SaveSystemSetting("Application Project Title", SettingResult)
             End If
 
-            SettingResult = lstColor.SelectedItem.ToString
-            IntResult = gUtils.PreferredColorValue(SettingResult)
-            gUtils.UserPrefSave(_sectionKey, "ColorTheme", IntResult.ToString, False)
+            ' With no colour selected the stored theme stays as it is.
+            If lstColor.SelectedItem IsNot Nothing Then
+                SettingResult = lstColor.SelectedItem.ToString
+                IntResult = gUtils.PreferredColorValue(SettingResult)
+                gUtils.UserPrefSave(_sectionKey, "ColorTheme", IntResult.ToString, False)
+            End If
 
             SettingResult = "0"
             If chkOutlook.Checked Then SettingResult = "1"
@@ -383,6 +386,7 @@ Friend Class dlgPrefs
             ' white.
             Dim lgBrush As LinearGradientBrush = New LinearGradientBrush(New Point(0, 0), New Point(Me.Width, 0), _backcolorDark, _backcolorLight)
             G.FillRectangle(lgBrush, Me.ClientRectangle)
+            lgBrush.Dispose()
         End If
     End Sub
 

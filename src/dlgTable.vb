@@ -206,7 +206,7 @@ Friend Class dlgTable
                             strOldName = _thisTbl.Rows(intRow).Item(_navigatorFld).ToString
                             If isDeleted Then
                                 ' REMOVE THIS RECORD
-                                _thisTbl.Rows(intRow).Delete()
+                                _thisTbl.Rows.RemoveAt(intRow)
                                 ' List lines are names, not keys. When two records share a name,
                                 ' this removes the single line they share.
                                 If lstRecords.Items.Contains(strOldName) Then
@@ -492,6 +492,7 @@ Friend Class dlgTable
             ' right.
             lgBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(Me.Width, 0), _backcolorDark, _backcolorLight)
             g.FillRectangle(lgBrush, Me.ClientRectangle)
+            lgBrush.Dispose()
         End If
     End Sub
 

@@ -624,6 +624,7 @@ Friend Class dlgTimeclock
                                                   New Point(Me.Width, 0), _
                                                   _backcolorDark, _backcolorLight)
             g.FillRectangle(brush, Me.ClientRectangle)
+            brush.Dispose()
         End If
     End Sub
 

@@ -110,6 +110,8 @@ Friend Class fMain
 
         On Error Resume Next
 
+        ' A minimized window's size and place are not kept, so the next start is not off screen.
+        If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         ' The part order must match the parse order in LocateMe.
         Dim s As String = Me.Width.ToString & "|" & Me.Height.ToString & "|" & Me.Top.ToString & "|" & Me.Left.ToString
         gUtils.UserPrefSave(_sectionKey, "MainFormLocation", s, False)
@@ -215,7 +217,8 @@ Friend Class fMain
     Private Sub lblDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblDB.Click
 
         Dim path As String = gData.CurrentDatabase
-        Dim fpath As String = System.IO.Path.GetDirectoryName(path)
+        ' No database gives no folder, and a root folder has no parent (Nothing).
+        Dim fpath As String = If(path.Length > 0, If(System.IO.Path.GetDirectoryName(path), ""), "")
 
         ' Opens the database's folder, and only if that folder exists.
         If fpath.Length > 0 Then
@@ -369,6 +372,7 @@ Friend Class fMain
             ' edge.
             g = New System.Drawing.Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(pnlToolbar.Width, 0), _backcolorDark, _backcolorLight)
             e.Graphics.FillRectangle(g, pnlToolbar.ClientRectangle)
+            g.Dispose()
         End If
 
     End Sub

@@ -54,20 +54,20 @@ Friend NotInheritable Class gApp
                Select Case curTable
                   Case TBL_Settings
                      designText = gSettings.ReadDesign
-                     If designText.Length = 0 Then errBase = "The design for System Settings could not be validated."
+                     If designText.Length = 0 Then errBase &= "The design for System Settings could not be validated. "
                      errItems = ""
                   Case TBL_BaseTable
                      designText = gProjectList.ReadDesign
-                     If designText.Length = 0 Then errBase = "The design for Project List could not be validated."
+                     If designText.Length = 0 Then errBase &= "The design for Project List could not be validated. "
                   Case TBL_ItemTable
                      designText = gProjectListItems.ReadDesign
-                     If designText.Length = 0 Then errItems = "The design for Project List Items could not be validated."
+                     If designText.Length = 0 Then errItems &= "The design for Project List Items could not be validated. "
                   Case TBL_Timeclock
                      designText = gTimeclock.ReadDesign
-                     If designText.Length = 0 Then errItems = "The design for the Timeclock could not be validated."
+                     If designText.Length = 0 Then errItems &= "The design for the Timeclock could not be validated. "
                   Case TBL_Links
                      designText = gLinks.ReadDesign
-                     If designText.Length = 0 Then errItems = "The design for the Web Locker (Links) could not be validated."
+                     If designText.Length = 0 Then errItems &= "The design for the Web Locker (Links) could not be validated. "
                End Select
             Next
 

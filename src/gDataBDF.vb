@@ -469,7 +469,7 @@ Friend NotInheritable Class gDataBDF
 
       Try
          If databaseConnStr.ToLower.EndsWith(BDF_EXT.ToLower) Then
-            databaseConnStr = databaseConnStr.Substring(0, databaseConnStr.LastIndexOf("\") + 1)
+            databaseConnStr = databaseConnStr.Substring(0, databaseConnStr.LastIndexOf("\") + 1) & BDF_DATAFLDR
          End If
 
          If Directory.Exists(databaseConnStr) Then
@@ -501,7 +501,7 @@ Friend NotInheritable Class gDataBDF
 
       Try
          If databaseConnStr.ToLower.EndsWith(BDF_EXT.ToLower) Then
-            databaseConnStr = databaseConnStr.Substring(0, databaseConnStr.LastIndexOf("\") + 1)
+            databaseConnStr = databaseConnStr.Substring(0, databaseConnStr.LastIndexOf("\") + 1) & BDF_DATAFLDR
             tblPath = databaseConnStr & tableName & "\"
          End If
          tblPath = databaseConnStr & tableName & "\"
@@ -640,10 +640,10 @@ Friend NotInheritable Class gDataBDF
 
       Try
          If tableName.Length > 0 Then
-            ' A .bdf path is cut back to its own folder ending in "\". Any other value is used as
+            ' A .bdf path is turned into the "_Data\" folder beside it. Any other value is used as
             ' given and must end with a separator.
             If databasePath.ToLower.EndsWith(BDF_EXT.ToLower) Then
-               databasePath = databasePath.Substring(0, databasePath.LastIndexOf("\") + 1)
+               databasePath = databasePath.Substring(0, databasePath.LastIndexOf("\") + 1) & BDF_DATAFLDR
             End If
             tblPath = databasePath & tableName & "\"
             ' The table folder is created even for a pure read, so reading an unknown table leaves
@@ -696,11 +696,13 @@ Friend NotInheritable Class gDataBDF
                   ' A full SELECT is cut down to its WHERE and ORDER BY parts, because RowFilter
                   ' accepts only an expression. Example: "SELECT * FROM T WHERE [A] = 1 ORDER BY
                   ' [B]" gives filter "[A] = 1" and sort "[B]". The match is case-sensitive, and a
-                  ' SELECT with no WHERE gives no filter at all.
+                  ' SELECT with no WHERE gives no filter, only its sort.
                   If filterText.StartsWith("SELECT ") Then
                      If filterText.Contains(" WHERE ") Then
                         filterText = filterText.Substring(filterText.IndexOf(" WHERE ")).Trim
                         filterText = filterText.Substring("WHERE".Length).Trim
+                     ElseIf filterText.Contains(" ORDER BY ") Then
+                        filterText = filterText.Substring(filterText.IndexOf(" ORDER BY "))
                      Else
                         filterText = ""
                      End If
@@ -714,13 +716,12 @@ Friend NotInheritable Class gDataBDF
 
                   ' DataTable Select() method doesn't seem to handle "SELECT" or "SELECT xxx, xxx FROM xxx WHERE...":
                   ' Therefore the filterText variable is considered to contain a filter expression, i.e.: "[First] IS NOT NULL"
-                  If filterText.Length > 0 Then
+                  If filterText.Length > 0 Or sortText.Length > 0 Then
                      ' ReadRows is switched to the dataview object to accomplish this.
-                     ' Filtered data
+                     ' Filtered or sorted data
                      Dim dvFil As DataView = tblLoad.DefaultView
                      dvFil.RowFilter = filterText
-                     ' Sort is applied only on the filtered path. Unfiltered results keep the
-                     ' order of Directory.GetFiles.
+                     ' Unsorted results keep the order of Directory.GetFiles.
                      If sortText.Length > 0 Then dvFil.Sort = sortText
                      dt = dvFil.ToTable
 
@@ -940,6 +941,9 @@ Friend NotInheritable Class gDataBDF
                         Dim ba() As Byte = CType(dRow(fldName), Byte())
                         File.WriteAllBytes(fileAtt, ba)
                         ba = Nothing
+                     ElseIf File.Exists(folderPath & keyVal & fldName & BDF_ATT_EXT) Then
+                        ' A cleared image drops the file saved before, so it is not read back.
+                        File.Delete(folderPath & keyVal & fldName & BDF_ATT_EXT)
                      End If
                      strArr(n) = fldName & "=" & fileAtt
 
@@ -950,7 +954,7 @@ Friend NotInheritable Class gDataBDF
                      Else
                         Dim val As String = dRow(fldName).ToString
                         ' Replace CR chars with placeholder to enable reading files into a String array without losing CR data.
-                        val = val.Replace(vbCrLf, BDF_CR_PLACEHLDR)
+                        val = val.Replace(vbCrLf, BDF_CR_PLACEHLDR).Replace(vbCr, BDF_CR_PLACEHLDR).Replace(vbLf, BDF_CR_PLACEHLDR)
                         strArr(n) = fldName & "=" & val
                      End If
 
@@ -1046,6 +1050,8 @@ Friend NotInheritable Class gDataBDF
                                        End If
                                     End If
                                     ba = Nothing
+                                 ElseIf File.Exists(tblPath & keyVal & fldName & BDF_ATT_EXT) Then
+                                    File.Delete(tblPath & keyVal & fldName & BDF_ATT_EXT)
                                  End If
                                  aData(n) = fldName & "=" & fileAtt
 
@@ -1057,7 +1063,7 @@ Friend NotInheritable Class gDataBDF
                                  Else
                                     Dim val As String = row(fldName).ToString
                                     ' Replace CR chars with placeholder to enable reading files into a String array without losing CR data.
-                                    val = val.Replace(vbCrLf, BDF_CR_PLACEHLDR)
+                                    val = val.Replace(vbCrLf, BDF_CR_PLACEHLDR).Replace(vbCr, BDF_CR_PLACEHLDR).Replace(vbLf, BDF_CR_PLACEHLDR)
                                     t = fldName & "=" & val
                                  End If
 

@@ -133,7 +133,8 @@ Friend NotInheritable Class gFileZip
                     zippedPath = pFolder & resultFileName & ".zip"
                 End If
 
-                'zip the folder
+                'zip the folder; an existing file of that name is replaced, as the save dialog asked
+                If File.Exists(zippedPath) Then File.Delete(zippedPath)
                 ZipFile.CreateFromDirectory(folderPath, zippedPath)
                 If File.Exists(zippedPath) Then zippedFilePath = zippedPath
 

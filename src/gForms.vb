@@ -102,7 +102,7 @@ Friend NotInheritable Class gForms
                                         ' rejects them.
                                         If dRow.Item(FldName(x)).ToString.Length > 0 Then
                                             If Not IsNumeric(dRow.Item(FldName(x))) Then
-                                                ErrText = FldLabel(x) & " is not a number."
+                                                ErrText &= " is not a number."
                                                 gUtils.WriteErrorLog(ErrText, "Incorrect Type", showMessages)
                                                 GoTo Get_Out
                                             End If
@@ -116,7 +116,7 @@ Friend NotInheritable Class gForms
                                     If Not dRow.Item(FldName(x)) Is DBNull.Value Then
                                         If dRow.Item(FldName(x)).ToString.Length > 0 Then
                                             If Not IsDate(dRow.Item(FldName(x))) Then
-                                                ErrText = FldLabel(x) & " is not a date."
+                                                ErrText &= " is not a date."
                                                 gUtils.WriteErrorLog(ErrText, "Incorrect Type", showMessages)
                                                 GoTo Get_Out
                                             End If

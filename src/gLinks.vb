@@ -303,10 +303,10 @@ Friend NotInheritable Class gLinks
 
                                 If ctrl2 IsNot Nothing Then
                                     ' The caption names the next action: "Hide" while the text is
-                                    ' visible, "Show" otherwise.
+                                    ' visible, "Show" while it is masked; any other text leaves it.
                                     If btnText = "show" Then
                                         ctrl2.Text = "Hide"
-                                    Else
+                                    ElseIf btnText = "hide" Then
                                         ctrl2.Text = "Show"
                                     End If
                                 End If

@@ -497,7 +497,7 @@ Friend NotInheritable Class gOutlook
                 If oFolder.Items.Count > 0 Then
                   ' Goes from the last index down because each Move takes the item out of this
                   ' folder and shifts the indexes of the items after it.
-                  For iItem = oFolder.Items.Count To 0 Step -1
+                  For iItem = oFolder.Items.Count To 1 Step -1
                     oItem = oFolder.Items(iItem)
                     If oItem IsNot Nothing Then
                       Dim sBodyText As String = oItem.Body
@@ -655,10 +655,13 @@ Friend NotInheritable Class gOutlook
                         If File.Exists(sDocument) = False Then
                           innerAttach.SaveAsFile(sDocument)
                         End If
+                        If File.Exists(sDocument) Then sDocList &= sDocument & "|"
                       Next
                       If File.Exists(sTempFile) = True Then
                         File.Delete(sTempFile)
                       End If
+                      ' The inner files are listed above; the deleted message is not.
+                      sDocument = sTempFile
                     End If
                   End If
                   If File.Exists(sDocument) Then
@@ -769,6 +772,7 @@ Friend NotInheritable Class gOutlook
                         If File.Exists(sDocument) = False Then
                           innerAttach.SaveAsFile(sDocument)
                         End If
+                        If File.Exists(sDocument) AndAlso myDocuments.Contains(sDocument) = False Then myDocuments.Add(sDocument)
                       Next
                       If File.Exists(sTempFile) = True Then
                         File.Delete(sTempFile)
@@ -958,7 +962,7 @@ Friend NotInheritable Class gOutlook
               oNewMessage.SendFrom = oItem.SendFrom
               Dim sBody As String = ""
               Dim sBodyHtml As String = ""
-              oOutlook = oItem.GetInspector
+              Dim oInspector As Object = oItem.GetInspector
               sBody = oItem.Body
               sBodyHtml = oItem.htmlbody
               If sBodyHtml Is Nothing Then
@@ -1674,7 +1678,7 @@ Friend NotInheritable Class gOutlook
                                                   Optional dateReceived As String = "", Optional showMessages As Boolean = True,
                                                   Optional includeEmailChain As Boolean = False) As DataTable
     Dim bNewSession As Boolean = False
-    Dim oOutlook As Object = GetObject(Nothing, "Outlook.Application")
+    Dim oOutlook As Object = If(IsOutlookRunning(), GetObject(Nothing, "Outlook.Application"), Nothing)
     If oOutlook Is Nothing Then
       Return Nothing
     Else
@@ -1850,7 +1854,7 @@ Friend NotInheritable Class gOutlook
   ''' </summary>
   Friend Shared Function OpenMailItem(outlookKeyList As List(Of String)) As Boolean
     Dim bReturn As Boolean = False
-    Dim oOutlook As Object = GetObject(Nothing, "Outlook.Application")
+    Dim oOutlook As Object = If(IsOutlookRunning(), GetObject(Nothing, "Outlook.Application"), Nothing)
     If oOutlook Is Nothing Then
       Return False
     Else

@@ -199,8 +199,8 @@ Friend NotInheritable Class gProjectList
                                 ' Both the old key and the old name are passed because
                                 ' selectedBaseID is empty when the project was found by RecordID.
                                 Dim countItemsCreated As Integer = gProjectListItems.CopyItemRecordsByBaseKey(selectedBaseID, baseName, baseKeyID, newBaseName)
+                                CopyBaseRecord = newBaseName
                             End If
-                            CopyBaseRecord = newBaseName
                         End If
                         'DialogResult.No means do not copy the base or the associated files.
                     End If
@@ -222,6 +222,7 @@ Friend NotInheritable Class gProjectList
         Dim x As Integer = 0
         Dim y As Integer = 0
         Try
+            If _connString.Length = 0 Then _connString = gData.CurrentConnectionString
             If filesFolder.Length > 0 Then
                 Dim appDirs As String() = Directory.GetDirectories(filesFolder)
                 If appDirs IsNot Nothing Then
@@ -264,6 +265,9 @@ Friend NotInheritable Class gProjectList
                                         y += 1
                                     Loop
                                 End If
+                            Else
+                                ' Without the project list no folder is known to be an orphan.
+                                saveFolders.Clear()
                             End If
                             x = saveFolders.Count - 1
                             y = 0

@@ -344,7 +344,7 @@ Friend NotInheritable Class gSettings
                sRecord("Setting_Name") = recName & " Copy (" & uniqueKey.Substring(uniqueKey.Length - 4) & ")"
 
                sRecord.EndEdit()
-               Dim cnt As Integer = ValidateAndSaveDataRow(sRecord, False)
+               Dim cnt As Integer = ValidateAndSaveDataRow(sRecord, True)
                ' Only exactly one saved row counts as success; then the caller's key is switched
                ' to the copy.
                If cnt = 1 Then
@@ -450,8 +450,7 @@ Friend NotInheritable Class gSettings
       ' NOTE:   This script can be shared by other code locations - form, data reader, etc.
       ' --------------------------------------------------------------------------
       Dim recsSaved As Integer = 0    ' return value.
-      ' Validation failures and exceptions both return 0, and exceptions are not logged, so
-      ' callers only see that nothing was saved.
+      ' Validation failures and exceptions both return 0; exceptions are logged.
       Try
          ' CHECK DATA VALIDATION:
          If gForms.ValidateRow(dRow, _fldNames, _fldLabels, _fldTypes, _fldFormats, _fldCalcs, _fldRequired, False) Then
@@ -461,7 +460,7 @@ Friend NotInheritable Class gSettings
             recsSaved = gData.SaveDataRow(dRow, _connString, _tableName, _fldNames, _fldTypes, isNewRecord, False)
          End If
       Catch ex As Exception
-         'LogError: No need to log any error, just return 0 = record did not save.
+         gUtils.WriteToLog(ex, False, "")
       End Try
       Return recsSaved
    End Function

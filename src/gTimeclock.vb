@@ -219,8 +219,8 @@ Friend NotInheritable Class gTimeclock
               If nSaved = 1 Then
                 'if this record is an Item linked to other records by its base Key, then update those records with the new base name
                 itmCount = gProjectListItems.CopyItemRecordsByBaseKey(baseKeyID, baseName, newID, newName)
+                copyName = newName
               End If
-              copyName = newName
             End If
           End If
         End If
@@ -498,7 +498,7 @@ Friend NotInheritable Class gTimeclock
 
           tblRow.EndEdit()
 
-          Dim nSaved As Integer = ValidateAndSaveDataRow(tblRow, False)
+          Dim nSaved As Integer = ValidateAndSaveDataRow(tblRow, True)
 
           If nSaved = 1 Then
             recordKeyID = tblRow(FLD_KEYID).ToString
@@ -622,7 +622,7 @@ Friend NotInheritable Class gTimeclock
 
 #Region "Database Functions"
   ''' <summary>
-  ''' Returns 0 when validation fails or the save throws; the exception is not logged.
+  ''' Returns 0 when validation fails or the save throws; the exception is logged.
   ''' </summary>
   Private Shared Function ValidateAndSaveDataRow(ByRef dRow As DataRow,
                                                  isNewRecord As Boolean) As Integer
@@ -633,7 +633,7 @@ Friend NotInheritable Class gTimeclock
       End If
 
     Catch ex As Exception
-      'do nothing
+      gUtils.WriteToLog(ex, False, "")
     End Try
     Return nSaved
   End Function

@@ -215,9 +215,10 @@ Friend NotInheritable Class gTreeview
 					'find the selected base KeyID
 					Dim selectedBaseKeyID As String = BaseKeyIDByName(selectedBaseName)
 
+					' Loading another base resets the remembered item name; reloading the same base
+					' after an item edit or copy keeps it.
+					If selectedBaseName <> _lastBaseName Then _lastItemName = ""
 					_lastBaseName = selectedBaseName
-					' Loading any named base resets the remembered item name.
-					_lastItemName = ""
 					' Single quotes are doubled so a name like O'Neil stays inside the quoted
 					' filter literal.
 					selectedBaseName = selectedBaseName.Replace("'", "''")

@@ -191,8 +191,7 @@ Friend Module gUtils
                 restoreAll = True
             End If
 
-            ' A False result is not reported to the user; SyncFolderToFolder returns False without
-            ' logging.
+            ' A False result shows no summary; SyncFolderToFolder has logged and shown the error.
             If SyncFolderToFolder(updateTargFile, newTargFile, srcRoot, targRoot, restoreAll) Then
                 Dim nLine As String = Environment.NewLine
                 Dim msg As String = "Files Added to Backup = " & newTargFile.ToString & nLine _
@@ -258,6 +257,7 @@ Friend Module gUtils
             End If
         Catch ex As Exception
             U = False
+            WriteToLog(ex, True)
         End Try
         'returns boolean:
         Return U
@@ -529,7 +529,6 @@ Friend Module gUtils
         On Error Resume Next
         'clean up the temp files in the temp folder and its sub-folders:
         Dim tempFolder As String = GetTempDirectory()
-        Dim tempFiles As String() = Directory.GetFiles(tempFolder)
 
         Dim idx1 As Integer = 0
 
@@ -538,6 +537,7 @@ Friend Module gUtils
                 tempFolder = otherFolder
             End If
         End If
+        Dim tempFiles As String() = Directory.GetFiles(tempFolder)
 
         If tempFiles.Length > 0 Then
 
@@ -1122,9 +1122,9 @@ Friend Module gUtils
     Friend Sub SendEmailNote(ByVal emailTo As String, _
                              ByVal emailSubject As String, _
                              ByVal emailBody As String)
-        ' The subject and body are joined into the mailto text as they are, with no URL encoding.
-        Dim emailString As String = "mailto:" & emailTo & " ?subject=" & emailSubject _
-            & " &body=" & emailBody
+        ' The subject and body are URL-encoded, so "&", "#" and line breaks stay in the text.
+        Dim emailString As String = "mailto:" & emailTo & " ?subject=" & Uri.EscapeDataString(emailSubject) _
+            & " &body=" & Uri.EscapeDataString(emailBody)
 
         Try
             Process.Start(emailString)
@@ -1484,7 +1484,8 @@ Friend Module gUtils
                     Dim fileExtArray As String() = fileExtensions.Split("|"c)
                     For idx = 0 To fileExtArray.GetUpperBound(0)
                         If fileExtArray(idx).Contains(saveExt) Then
-                            .FilterIndex = idx
+                            ' FilterIndex counts from 1.
+                            .FilterIndex = idx + 1
                             Exit For
                         End If
                     Next
@@ -1592,7 +1593,7 @@ Friend Module gUtils
         Return U
     End Function
 
-    Friend Function ShowFontDialog(ByRef txtBox As System.Windows.Forms.TextBox) As Boolean
+    Friend Function ShowFontDialog(ByVal txtBox As System.Windows.Forms.TextBox) As Boolean
         Dim ctr As New System.Windows.Forms.FontDialog
         Dim U As Boolean = False
 
@@ -1607,8 +1608,8 @@ Friend Module gUtils
                     txtBox.ForeColor = .Color
                     U = True
                 Else
-                    ' txtBox is ByRef, so cancelling sets the caller's own variable to Nothing;
-                    ' the caller must not use that reference after a False return.
+                    ' txtBox is ByVal, so cancelling drops only this local reference; the
+                    ' caller's text box stays as it was.
                     txtBox = Nothing
                 End If
 
@@ -1925,8 +1926,8 @@ Friend Module gUtils
             U = False
         Finally
             ' For the print verb, the launched program is given time to become idle and is then
-            ' asked to close its main window.
-            If intOption = 1 Then
+            ' asked to close its main window, once it was started.
+            If intOption = 1 And U Then
                 If Not p1.HasExited Then
                     p1.WaitForInputIdle()
                     p1.CloseMainWindow()

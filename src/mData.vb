@@ -83,11 +83,11 @@ Friend NotInheritable Class mData
                         If originalDataQry.ToUpper.Contains(" * FROM") Then
                             '-> But...there could be only a single table, no join, and no where clause
                             'so...we use the *, and have no table name
-                            Dim tbl As String = originalDataQry.Substring(originalDataQry.IndexOf(" FROM ")).Trim
+                            Dim tbl As String = originalDataQry.Substring(originalDataQry.ToUpper.IndexOf(" FROM ")).Trim
                             'OK, now remove the 'FROM ' at the beginning
                             tbl = tbl.Substring("FROM".Length + 1).Trim
                             'OK, now trim everything after the table name (before the first space)
-                            tbl = tbl.Substring(0, tbl.IndexOf(" ")).Trim
+                            If tbl.Contains(" ") Then tbl = tbl.Substring(0, tbl.IndexOf(" ")).Trim
                             aryJoins.Add([tbl])
                         Else
                             '-> The chance that the tablename is not embedded into the original query is
@@ -102,7 +102,7 @@ Friend NotInheritable Class mData
                                 ElseIf parts(cCnt).ToUpper.StartsWith("SELECT ") Then
                                     parts(cCnt) = parts(cCnt).Substring("SELECT ".Length).Trim
                                 ElseIf parts(cCnt).ToUpper.Contains(" FROM ") Then
-                                    parts(cCnt) = parts(cCnt).Substring(0, parts(cCnt).IndexOf(" FROM ")).Trim
+                                    parts(cCnt) = parts(cCnt).Substring(0, parts(cCnt).ToUpper.IndexOf(" FROM ")).Trim
                                     lastOne = True
                                     '  exit at the first encounter of ",", i.e., when we find a new field in the select string
                                 End If
@@ -139,7 +139,7 @@ Friend NotInheritable Class mData
                         Case Is = fType.Contains("date")
                             fType = FLDTYPE_DATE
                             fLen = 0
-                        Case Is = fType.Contains("bigint")
+                        Case Is = fType.Contains("bigint"), Is = fType.Contains("int64")
                             fType = FLDTYPE_BIGINT
                             fLen = 0
 
@@ -709,7 +709,7 @@ Friend NotInheritable Class mData
                                     End If
 
                                 Else
-                                    tbl = Nothing
+                                    Continue For
                                 End If
                             End If
                         Next
