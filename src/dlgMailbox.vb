@@ -207,9 +207,10 @@ Friend Class dlgMailbox
 
                         Dim newFile As String = sTempDir & s
 
-                        ' A copy left on disk from an item removed or cleared before is replaced.
+                        ' File.Copy does not overwrite. If the temp name already exists on disk,
+                        ' the exception is logged and the rest of this batch of paths is skipped.
                         If Not sSource = newFile Then
-                            File.Copy(sSource, newFile, True)
+                            File.Copy(sSource, newFile)
                         End If
 
                         If Not .Items.Contains(s) Then

@@ -48,6 +48,7 @@ Public Class DocumentsTests
         Dim projectFolder As String = gApp.AppFilesFolder(gTreeview.BaseKeyIDByName(Sample))
         Dim orphanFolder As String = gApp.AppFilesFolder("", True) & "NOPROJECTHASTHISKEY"
         Directory.CreateDirectory(orphanFolder)
+        gProjectList._connString = ""
 
         Using answers As New Dialogs(DialogResult.OK)
             gApp.CleanupOrphanFiles()
