@@ -716,9 +716,8 @@ Friend Class ctrlImage
       If picMeasure.Image IsNot Nothing Then
         _imageFileName = CreateTempDirTempFile(".bmp") 'NOTE: do not delete this file
         btnShowClipper.Enabled = True
-        ' The file extension does not choose the format; Save(String) picks the encoder from the
-        ' image.
-        picMeasure.Image.Save(_imageFileName)
+        ' Saved as a bitmap, as its .bmp name says.
+        picMeasure.Image.Save(_imageFileName, System.Drawing.Imaging.ImageFormat.Bmp)
         LookupSettings()
         LoadSelectedImage()
         RaiseEvent _ImageChanged(False, Me.Name)

@@ -91,7 +91,7 @@ Friend Class dlgForm
         ' The order width|height|top|left must match the parsing of EditFormLocation in
         ' AddEditRecord.
         Dim formLocation As String = Me.Width.ToString & "|" & Me.Height.ToString & "|" & Me.Top.ToString & "|" & Me.Left.ToString
-        gUtils.UserPrefSave(_tableName, "EditFormLocation", formLocation, False)
+        If Me.WindowState <> FormWindowState.Minimized Then gUtils.UserPrefSave(_tableName, "EditFormLocation", formLocation, False)
         If _ctrlF IsNot Nothing Then
             _ctrlF.CloseControl()
             Controls.Remove(_ctrlF)

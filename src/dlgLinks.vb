@@ -146,7 +146,7 @@ Friend Class dlgLinks
                 Me.Left.ToString & "|" & _
                 Me.Height.ToString & "|" & _
                 Me.Width.ToString
-            UserPrefSave(_thisKey, "Location", sVal, False)
+            If Me.WindowState <> FormWindowState.Minimized Then UserPrefSave(_thisKey, "Location", sVal, False)
 
             sVal = "0"
             If Me.TopMost Then sVal = "1"

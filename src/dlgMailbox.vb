@@ -104,7 +104,7 @@ Friend Class dlgMailbox
 
         ' The field order here must match the read in AddDocumentFileToList.
         Dim s As String = Me.Top.ToString & "|" & Me.Left.ToString & "|" & Me.Height.ToString & "|" & Me.Width.ToString
-        UserPrefSave(_thisKey, "Location", s, False)
+        If Me.WindowState <> FormWindowState.Minimized Then UserPrefSave(_thisKey, "Location", s, False)
 
         lstFiles.Items.Clear()
         _fileNames.Clear()

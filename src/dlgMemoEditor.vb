@@ -260,7 +260,7 @@ Friend Class dlgMemoEditor
     ' The field order must match the order LocateMe reads.
     Dim sVal As String = Me.Width.ToString & "|" & Me.Height.ToString & "|" &
       Me.Top.ToString & "|" & Me.Left.ToString
-    gUtils.UserPrefSave(_sectionKey, "FormLocation", sVal, False)
+    If Me.WindowState <> FormWindowState.Minimized Then gUtils.UserPrefSave(_sectionKey, "FormLocation", sVal, False)
 
   End Sub
 

@@ -153,7 +153,7 @@ Friend Class dlgTable
         Dim strLocation As String = Me.Width.ToString & "|" & Me.Height.ToString & "|" &
                                     Me.Top.ToString & "|" & Me.Left.ToString
         ' Saved in the same order LocateMe reads it back.
-        gUtils.UserPrefSave(_tableName, "TableFormLocation", strLocation, False)
+        If Me.WindowState <> FormWindowState.Minimized Then gUtils.UserPrefSave(_tableName, "TableFormLocation", strLocation, False)
         _thisTbl = Nothing
         RaiseEvent _FormClosing()
     End Sub

@@ -186,7 +186,7 @@ Friend Class dlgTimeclock
 
             selStr = Me.Top.ToString & "|" & Me.Left.ToString & "|" &
                      Me.Height.ToString & "|" & Me.Width.ToString
-            gUtils.UserPrefSave(_thisKey, "Location", selStr, False)
+            If Me.WindowState <> FormWindowState.Minimized Then gUtils.UserPrefSave(_thisKey, "Location", selStr, False)
 
             selStr = "0"
             If Me.TopMost Then selStr = "1"

@@ -887,7 +887,7 @@ Friend NotInheritable Class gProjectListItems
                     dRow("Document_Name") = docName
                     dRow.EndEdit()
 
-                    rows = ValidateAndSaveDataRow(dRow, False)
+                    rows = ValidateAndSaveDataRow(dRow, True)
                     ' Only exactly one saved row counts as success; otherwise "" is returned.
                     If rows = 1 Then
                         recID = dRow(mData.FLD_RECORDID).ToString
@@ -955,7 +955,7 @@ Friend NotInheritable Class gProjectListItems
                                 ' folder; a file elsewhere is stored the way added files are.
                                 tbl.Rows(i)("Document_Path") = CheckStorageFilepath(copyToBaseKey, filepath, inAppFolder)
                                 tbl.Rows(i).EndEdit()
-                                Dim rows As Integer = ValidateAndSaveDataRow(tbl.Rows(i), False)
+                                Dim rows As Integer = ValidateAndSaveDataRow(tbl.Rows(i), True)
                                 If rows > 0 Then iRecords += 1
                             End If
                         Next
