@@ -2321,7 +2321,7 @@ ExitFunction:
 
                             For ctr = 0 To chklst.Items.Count - 1
                                 Dim tmp As String = chklst.Items(ctr).ToString
-                                If lst.Contains(tmp) Or chklst.CheckedItems.Contains(tmp) Then chklst.SetItemChecked(ctr, True)
+                                If lst.Contains(tmp) Then chklst.SetItemChecked(ctr, True)
                             Next
                             lst = Nothing
                         End If

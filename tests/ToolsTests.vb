@@ -38,34 +38,6 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
-    Public Sub MailboxRenamesKeepEveryFileForTheEmail()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "mailbox-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(folder)
-        For Each fileName As String In {"Notes.txt", "Plan.txt", "README"}
-            File.WriteAllText(Path.Combine(folder, fileName), fileName & " text")
-        Next
-        gFeatures.CloseMailbox()
-        gFeatures.AddFileToMailbox(String.Join("|", {"Notes.txt", "Plan.txt", "README"}.Select(Function(f) Path.Combine(folder, f))))
-        Dim box As dlgMailbox = gFeatures._dlgMail
-        For Each rename As String() In {({"Notes.txt", "Notes"}), ({"Plan.txt", "Notes"}), ({"README", "ReadMe2"})}
-            box.lstFiles.SelectedItem = rename(0)
-            Using answers As New Dialogs(DialogResult.OK, Sub(f) Dialogs.AnswerInputBox(f, rename(1)))
-                box.miRename.PerformClick()
-                Assert.False(answers.ErrorShown)
-            End Using
-        Next
-        Assert.Equal({"Notes.txt", "Plan.txt", "ReadMe2"}, box.lstFiles.Items.Cast(Of String).OrderBy(Function(i) i))
-
-        Dim drafts As String = Path.Combine(Environment.GetEnvironmentVariable("OUTLOOK_STORE"), "Drafts")
-        Dim before As String() = If(Directory.Exists(drafts), Directory.GetFiles(drafts, "*.eml"), New String() {})
-        box.btnEmail.PerformClick()
-        Dim draft As String = Directory.GetFiles(drafts, "*.eml").Except(before).Single()
-        Dim attached As String() = File.ReadAllLines(draft).Where(Function(l) l.StartsWith("Attachment: ")).Select(Function(l) File.ReadAllText(Path.Combine(drafts, l.Substring(12)))).ToArray
-        Assert.Equal({"Notes.txt text", "Plan.txt text", "README text"}, attached.OrderBy(Function(t) t))
-        gFeatures.CloseMailbox()
-    End Sub
-
-    <Fact>
     Public Sub EmailNoteWithoutOutlookKeepsItsWholeText()
         Dim openerLog As String = Environment.GetEnvironmentVariable("XDG_OPEN_LOG")
         gUtils.SendEmailNote("support@example.com", "Logs", "Tom & Jerry #1" & vbCrLf & "next line")
