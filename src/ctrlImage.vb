@@ -511,7 +511,7 @@ Friend Class ctrlImage
     Dim resizeImage As Boolean = False
     ' Built outside the Try, so unreadable data throws to DisplayImageOnUI's handler and the image
     ' is not cleared.
-    Dim imageFromFile As System.Drawing.Bitmap = New Bitmap(CType(memStream, Stream))
+    Dim imageFromFile As System.Drawing.Bitmap = New Bitmap(memStream)
     Dim scaleMaster As Single = 1.0
     Dim scaleWidth As Single = 1.0
     Dim scaleHeight As Single = 1.0

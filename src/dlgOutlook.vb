@@ -136,14 +136,13 @@ Class dlgOutlook
         '
         Try
             'reflection
-            Dim dgvType As Type = DataGridView1.[GetType]()
+            Dim dgvType As Type = DataGridView1.GetType()
             ' DoubleBuffered is protected on Control, so it can only be set through non-public
             ' reflection.
             Dim pi As System.Reflection.PropertyInfo = dgvType.GetProperty("DoubleBuffered", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             pi.SetValue(DataGridView1, True, Nothing)
 
-            Dim obj As DataGridView = DataGridView1
-            With obj
+            With DataGridView1
                 ' -1 turns on every anchor bit, so the grid stretches with all four edges of the
                 ' form.
                 .Anchor = CType(-1, AnchorStyles)

@@ -345,7 +345,7 @@ Friend Class dlgTimeclock
                 ' The entry leaves the list only when the delete reports "DELETED" or the text was
                 ' empty.
                 If recID = "DELETED" Then
-                    .Items.Remove(CStr(.SelectedItem.ToString))
+                    .Items.Remove(.SelectedItem.ToString)
                 End If
 
             End If

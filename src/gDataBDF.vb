@@ -46,8 +46,7 @@ Friend NotInheritable Class gDataBDF
       Dim d As String = _appName.Replace(" ", "")
       ' Example: assembly "My App" gives "...MyAppData\MyApp_Data.bdf". UserFolderPath's result is
       ' joined with no separator added.
-      Dim p As String = gUtils.UserFolderPath("") & d & "Data\" & d & "_Data.bdf"
-      Return p
+      Return gUtils.UserFolderPath("") & d & "Data\" & d & "_Data.bdf"
    End Function
 
    Friend Shared Function IsBDFType(ByVal databaseName As String) As Boolean

@@ -126,7 +126,7 @@ Friend NotInheritable Class mData
                 '-> Make sure field names do not contain spaces or illegal characters
                 For cCnt = 0 To (.Columns.Count - 1)
                     Dim fName As String = .Columns(cCnt).ColumnName
-                    Dim fType As String = CStr(.Columns(cCnt).DataType.ToString.ToLower)
+                    Dim fType As String = .Columns(cCnt).DataType.ToString.ToLower
                     Dim fLen As Integer = .Columns(cCnt).MaxLength
 
                     '-> check for the specific tbl name in the join list
