@@ -291,7 +291,6 @@ Friend Class ctrlTreeview
         Dim maxTextLen As Integer = 0
         Dim e As Integer = 0
         Dim d As Integer = 0
-        Dim dd As Integer = 0
 
         Try
             _dtTbl = thisTbl
@@ -1296,7 +1295,6 @@ Friend Class ctrlTreeview
     Private Sub UpdateNodeColor(ByVal nodeTag As String)
         Dim oldColor As Color = Color.Black
         Dim newColor As Color = Color.Black
-        Dim changeColor As Integer = 0
 
         Try
             Select Case nodeTag

@@ -293,7 +293,6 @@ Class dlgOutlook
     End Sub
     Private Sub LoadMessages()
         Dim includeSubfolders As Boolean = False
-        Dim isLastYearOnly As Boolean = True
         Dim item As String = ""
         Try
             '
@@ -331,7 +330,6 @@ Class dlgOutlook
         End Try
     End Sub
     Private Sub LoadDataIntoGrid()
-        Dim excludedFlds As String = "|Sender_Email_Address|Subject_Text|"
         Dim filter As String = ""
         Dim item As String = ""
         Dim opr As String = ""
@@ -577,7 +575,6 @@ Class dlgOutlook
 
     Private Sub btnTextSearchFldr_Click(sender As Object, e As EventArgs) Handles btnTextSearch.Click
         Dim item As String = ""
-        Dim tAry() As String
         Dim textSearch As String
         Dim importanceSearch As String
         Dim readSearch As String

@@ -200,7 +200,6 @@ Friend Class dlgPrefs
         Dim file1 As String = Path.GetFileName(path1)  ' projects.db3
         Dim path2 As String = ""
 
-        Dim step1 As Integer = 0
 
         Try
             path1 = Path.GetDirectoryName(path1)  ' ~/path/

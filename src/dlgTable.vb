@@ -39,7 +39,6 @@ Friend Class dlgTable
                               ByVal navigatorFld As String, ByVal titleText As String,
                               Optional ByVal filterFields As String = "")
         ' Passes a pre-defined datatable (and table abbreviation) in order to
-        Dim cntName As Integer = 0
 
         Try
             '----------------------------------------------------------

@@ -343,7 +343,6 @@ Friend NotInheritable Class gDataBDF
    Friend Shared Function ValidateTable(ByVal connectionString As String, ByVal tableName As String, ByVal fieldNames As String, ByVal fieldTypes As String, ByVal shouldAddTable As Boolean) As Boolean
       Dim result As Boolean = False
       Dim pathTable As String = connectionString & tableName & "\"
-      Dim cntr As Integer = 0
 
       Try
 

@@ -209,7 +209,6 @@ Friend NotInheritable Class gLinks
     Friend Shared Function ReadLinksTable() As System.Data.DataTable
         Dim dTbl As System.Data.DataTable = Nothing
         Dim deletedRows As String = ""
-        Dim cnt As Integer = 0
 
         Try
             dTbl = gData.ReadDataTable(_connString, _tableName, _fldNames,
@@ -333,7 +332,6 @@ Friend NotInheritable Class gLinks
 
     End Sub
     Private Shared Sub FormFillLists(ByRef ctrlF As ctrlForm)
-        Dim links() As String = Nothing
         Dim ret As Integer = 0
 
         Try

@@ -1692,7 +1692,6 @@ Friend NotInheritable Class gOutlook
       Dim oSubFolder As Object = Nothing
       Dim dtReturn As DataTable = Nothing
       Dim sErrMsg As String = ""
-      Dim sFilter As String = ""
       Dim sCRLF As String = Environment.NewLine
       Dim sFieldsList As String = gOutlook.OutlookTblFields
       Dim sTypesList As String = gOutlook.OutlookTblTypes

@@ -251,7 +251,6 @@ Friend NotInheritable Class gProjectList
                                     x = saveFolders.Count - 1
                                     y = 0
                                     Do While y <= x
-                                        Dim recordExists As Boolean = True
                                         ' Quotes are doubled because the folder name goes straight
                                         ' into a DataTable.Select filter.
                                         Dim testRows As DataRow() = refTbl.Select(FLD_KEYID & " = '" & saveFolders(y).Replace("'", "''") & "'")
@@ -346,7 +345,6 @@ Friend NotInheritable Class gProjectList
     End Sub
     Private Shared Sub FormFillLists(ByRef ctrlF As ctrlForm) Handles _dlgForm._FillLists
         'this event allows you to update control lists
-        Dim tempList As String() = Nothing
         Dim selectedPos As Integer = 0
         Try
             If ctrlF IsNot Nothing Then

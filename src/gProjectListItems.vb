@@ -701,7 +701,6 @@ Friend NotInheritable Class gProjectListItems
     Friend Shared Function RecategorizeFiles(ByVal baseKeyID As String, ByVal currentCategory As String) As Boolean
         ' Called from RHC
         Dim rtn As Boolean = False
-        Dim task As String = ""
         Dim tbl As DataTable = Nothing
         Dim selectedItems As List(Of String) = Nothing
         Dim fields As List(Of String) = Nothing

@@ -415,7 +415,6 @@ Friend NotInheritable Class gSettings
       '          You can use mData.GetListOfSystemCodes(),
       '          You can use mData.GetListFromQuery()
       ' --------------------------------------------------------------------------
-      Dim listVals() As String = Nothing
       Dim fldValue As Integer = 0
       Try
          If ctrlF IsNot Nothing Then

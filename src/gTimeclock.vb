@@ -542,7 +542,6 @@ Friend NotInheritable Class gTimeclock
     End Try
   End Sub
   Private Shared Sub FormFillLists(ByRef ctrlF As ctrlForm)
-    Dim itemList() As String = Nothing
     Dim ndx As Integer = 0
     Try
       If ctrlF IsNot Nothing Then

@@ -217,7 +217,6 @@ Friend Module gUtils
         Try
             If ReadAllSubFolders(dirList, srcRoot, srcRoot) Then
                 Dim gotFiles As String()
-                Dim thisFilePath As String = ""
 
                 For idx = 0 To dirList.Count - 1
                     gotFiles = Directory.GetFiles(dirList(idx).ToString)
@@ -266,7 +265,6 @@ Friend Module gUtils
     Private Function ReadAllSubFolders(ByRef dirList As ArrayList, ByVal startDirectory As String, ByVal parentDirectory As String) As Boolean
         Dim U As Boolean = True
         Dim subDirCount As Integer = 0
-        Dim upperLimit As Integer = 0
         ' curParent is Static, so it keeps its value across separate top-level calls and is
         ' replaced only when a new parent does not start with the old one.
         Static curParent As String
@@ -1844,7 +1842,6 @@ Friend Module gUtils
         ' The log path is set on first use, so any caller can write to the log without setting it
         ' up first.
         InitializeLogFile()
-        Dim logFileName As String = _logFilePath
         Dim msgTime As String = System.DateTime.Now.ToShortDateString _
                     & " " & System.DateTime.Now.ToShortTimeString
         Dim msg As String = userMessage

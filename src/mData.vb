@@ -571,12 +571,9 @@ Friend NotInheritable Class mData
 
         Dim tbl As DataTable = Nothing
         Dim tNames As ArrayList = Nothing
-        Dim fldsToRead As ArrayList = Nothing
         Dim textToFind As String = ""
         Dim searchFlds As String = "KeyID|SourceKey|Search_For|Search_Results|Table_Name|Field_Name"
         Dim searchTypes As String = "VARCHAR|VARCHAR|VARCHAR|TEXT|VARCHAR|VARCHAR"
-        Dim fldQuery As String = "FLD=Table_Name"
-        Dim idFld As String = FLD_KEYID
         Dim rCnt As Integer = 0
         Dim fCnt As Integer = 0
         Dim cCnt As Integer = 0
