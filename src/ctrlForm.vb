@@ -2203,10 +2203,10 @@ ExitFunction:
                 ' CheckedListBox is tested before ListBox because it derives from ListBox and
                 ' would otherwise take the ListBox branch.
                 If TypeOf (ctrl) Is CheckBox Then
-                    Dim strBox As CheckBox = CType(ctrl, CheckBox)
+                    Dim chkBox As CheckBox = CType(ctrl, CheckBox)
                     fldVal = "No"
-                    If strBox IsNot Nothing Then
-                        If strBox.Checked Then
+                    If chkBox IsNot Nothing Then
+                        If chkBox.Checked Then
                             fldVal = "Yes"
                         End If
                     End If
@@ -2293,9 +2293,9 @@ ExitFunction:
                 End If
 
                 If TypeOf (ctrl) Is CheckBox Then
-                    Dim strBox As CheckBox = CType(ctrl, CheckBox)
+                    Dim chkBox As CheckBox = CType(ctrl, CheckBox)
                     Dim newVal As String = fldValue.ToString
-                    If strBox IsNot Nothing Then strBox.Checked = (newVal = "Yes")
+                    If chkBox IsNot Nothing Then chkBox.Checked = (newVal = "Yes")
                 ElseIf TypeOf (ctrl) Is CheckedListBox Then
                     Dim chklst As CheckedListBox = CType(ctrl, CheckedListBox)
                     If chklst IsNot Nothing Then

@@ -1263,15 +1263,15 @@ Friend NotInheritable Class gOutlook
               ' here" becomes "see here".
               If aLines(iLine).ToLower.Contains("<http") Then
                 sTemp = aLines(iLine).ToLower.Trim
-                Dim sTemp3 As String = ""
-                Dim sTemp4 As String = ""
+                Dim sBeforeLink As String = ""
+                Dim sAfterLink As String = ""
                 If sTemp.StartsWith("<http") = False Then
-                  sTemp3 = aLines(iLine).Substring(0, sTemp.IndexOf("<http")).Trim
+                  sBeforeLink = aLines(iLine).Substring(0, sTemp.IndexOf("<http")).Trim
                 End If
                 If sTemp.EndsWith(">") = False Then
-                  sTemp4 = aLines(iLine).Substring(sTemp.LastIndexOf(">") + 1).Trim
+                  sAfterLink = aLines(iLine).Substring(sTemp.LastIndexOf(">") + 1).Trim
                 End If
-                sTemp = sTemp3 & " " & sTemp4
+                sTemp = sBeforeLink & " " & sAfterLink
                 aLines(iLine) = sTemp.Trim
               End If
               ' Lines wrapped entirely in angle brackets are removed.

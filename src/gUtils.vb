@@ -578,11 +578,11 @@ Friend Module gUtils
                 ' are left in it.
                 If doDelete Then
                     If Directory.Exists(sdirArray(idx3)) Then
-                        Dim dummy As String() = Directory.GetFiles(sdirArray(idx3))
-                        If dummy Is Nothing Then
+                        Dim remainingFiles As String() = Directory.GetFiles(sdirArray(idx3))
+                        If remainingFiles Is Nothing Then
                             Directory.Delete(sdirArray(idx3))
                         Else
-                            If dummy.Length = 0 Then
+                            If remainingFiles.Length = 0 Then
                                 Directory.Delete(sdirArray(idx3))
                             End If
                         End If
