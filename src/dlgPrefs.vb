@@ -196,8 +196,8 @@ Friend Class dlgPrefs
 
     Private Sub btnMove_Click(sender As Object, e As EventArgs) Handles btnMove.Click
 
-        Dim path1 As String = gData.CurrentDatabase    ' ~/path/projects.db3
-        Dim file1 As String = Path.GetFileName(path1)  ' projects.db3
+        Dim path1 As String = gData.CurrentDatabase    ' ~/path/projects.bdf
+        Dim file1 As String = Path.GetFileName(path1)  ' projects.bdf
         Dim path2 As String = ""
 
 
@@ -250,7 +250,7 @@ Friend Class dlgPrefs
             Dim dd As DialogResult = MessageBox.Show(msg, "Zip This Data Folder?", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
             If dd = System.Windows.Forms.DialogResult.Yes Then
-                Dim path1 As String = gData.CurrentDatabase      ' ~/path/projects.db3
+                Dim path1 As String = gData.CurrentDatabase      ' ~/path/projects.bdf
                 Dim file1 As String = Path.GetFileNameWithoutExtension(path1)
                 path1 = Path.GetDirectoryName(path1) & "\"    ' ~/path/
 

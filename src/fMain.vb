@@ -137,7 +137,7 @@ Friend Class fMain
 
         If (_isloaded And currentPath.Length > 0) Then
             ' The title comes from the system setting, or else from the database file name;
-            ' underscores become spaces, so "Client_Jobs.mdb" gives "Client Jobs".
+            ' underscores become spaces, so "Client_Jobs.bdf" gives "Client Jobs".
             Dim s As String = gSettings.ReadSystemSetting("Application Project Title")
             If s.Length = 0 Then
                 s = System.IO.Path.GetFileNameWithoutExtension(_curDatabase)
