@@ -200,7 +200,6 @@ Friend Class dlgPrefs
         Dim file1 As String = Path.GetFileName(path1)  ' projects.bdf
         Dim path2 As String = ""
 
-
         Try
             path1 = Path.GetDirectoryName(path1)  ' ~/path/
             If Not path1.EndsWith("\") Then path1 &= "\"
